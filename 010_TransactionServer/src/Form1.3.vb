@@ -415,18 +415,18 @@ Partial Public Class Form1
         End Try
     End Function
 
-    Private Sub cmnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuExit.Click
         Dim frmEXit As New FrmLogout
         frmEXit.SetParent(Me)
         frmEXit.txtID.Focus()
         frmEXit.ShowDialog()
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         RestartApp()
     End Sub
 
-    Private Sub cmnuUtility_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmnuUtility_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmnuUtility.Click
         ' The Indeterminate state is left unchanged. The CheckStateChanged handler then shows or
         ' hides the form.
         If cmnuUtility.CheckState = CheckState.Checked Then
@@ -436,7 +436,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub cmnuUtility_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmnuUtility_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmnuUtility.CheckStateChanged
         If cmnuUtility.CheckState = CheckState.Checked Then
             Me.Show()
         ElseIf cmnuUtility.CheckState = CheckState.Unchecked Then
@@ -444,13 +444,13 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub NotifyIcon1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub NotifyIcon1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NotifyIcon1.DoubleClick
         Me.Show()
         ' Setting Checked also fires CheckStateChanged, which calls Show again.
         cmnuUtility.CheckState = CheckState.Checked
     End Sub
 
-    Private Sub TimerDateTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerDateTime_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerDateTime.Tick
         ' Stops further ticks until SendDateTime returns, so syncs cannot overlap. If SendDateTime
         ' throws, the timer stays disabled.
         TimerDateTime.Enabled = False

@@ -31,6 +31,61 @@ Partial Public Class Form1
     Friend WithEvents lblSystemdate As System.Windows.Forms.ToolStripLabel
 
     ''' <summary>
+    ''' Returns the door ID (Controller_02) of the controller row at this IP for the event's door, the
+    ''' first field of the attendance log line. Returns "" when no row matches or the query fails.
+    ''' </summary>
+    Public Function GetUnitNoByIP(ByVal IP As String, ByVal DoorID As String) As String
+        Return GetControllerField("Controller_02", IP, DoorID)
+    End Function
+
+    ''' <summary>
+    ''' Returns the TagName of the controller row at this IP for the event's door, or "".
+    ''' </summary>
+    Public Function GetTagNameByIP(ByVal IP As String, ByVal DoorID As String) As String
+        Return GetControllerField("TagName", IP, DoorID)
+    End Function
+
+    Private Function GetControllerField(ByVal Field As String, ByVal IP As String, ByVal DoorID As String) As String
+        Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
+        Try
+            conn.Open()
+            Dim cmd As New SqlCommand("Select " & Field & " from Controller WHere Controller_01 = @IP AND Controller_02 = @DoorID", conn)
+            cmd.Parameters.AddWithValue("@IP", If(IP, ""))
+            cmd.Parameters.AddWithValue("@DoorID", CStr(DoorID))
+            Dim dr As SqlDataReader = cmd.ExecuteReader
+            GetControllerField = ""
+            If dr.Read() Then GetControllerField = dr(Field).ToString
+            dr.Close()
+        Catch ex As Exception
+            Return ""
+        Finally
+            conn.Close()
+            conn.Dispose()
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' True when the controller belongs to the visitor-card group (Table42), whose controllers
+    ''' TimerDeleteGroupCard removes visitor cards from. No row or an error gives False.
+    ''' </summary>
+    Public Function CheckGroupDeleteController(ByVal TagName As String) As Boolean
+        Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
+        Try
+            conn.Open()
+            Dim cmd As New SqlCommand("Select Table42_01 from Table42 WHere Table42_01 = @TagName", conn)
+            cmd.Parameters.AddWithValue("@TagName", If(TagName, ""))
+            Dim dr As SqlDataReader = cmd.ExecuteReader
+            CheckGroupDeleteController = dr.Read()
+            dr.Close()
+        Catch ex As Exception
+            Return False
+        Finally
+            conn.Close()
+            conn.Dispose()
+        End Try
+    End Function
+
+    ''' <summary>
     ''' Returns the TRANSACTIONS text for a code, or "" when no row matches or the query fails.
     ''' </summary>
     Public Function GetTrTransaction(ByVal Code As String) As String
@@ -352,7 +407,7 @@ Partial Public Class Form1
 
     End Function
 
-    Private Sub ClearEventListToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ClearEventListToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearEventListToolStripMenuItem.Click
         ListView1.Items.Clear()
         Call SystemLog("Manual Reactive TS Server")
         ' The server always ends active here, whatever its state before.
@@ -360,7 +415,7 @@ Partial Public Class Form1
         TransServerObj.Active = True
     End Sub
 
-    Private Sub btnEnable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnEnable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnEnable.Click
         ' Going online requires the database to open first, so the server is never activated while
         ' the link is down.
         If CheckConnection() Then
@@ -374,7 +429,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub btnDisable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDisable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDisable.Click
         TransServerObj.Active = False
         btnEnable.Enabled = True
         btnDisable.Enabled = False
@@ -382,7 +437,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub timersys_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub timersys_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles timersys.Tick
         ' HH gives 24-hour time, and tt still appends the AM/PM designator.
         lblSystemdate.Text = Format(Now, "dddd, dd MMM yyyy HH:mm:ss tt")
     End Sub
@@ -421,7 +476,7 @@ Partial Public Class Form1
             Return False
         End Try
     End Function
-    Private Sub TimerCheckDB_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerCheckDB_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckDB.Tick
         ' The timer stays off unless the counter is still below 5. After a failed reconnect it is
         ' not re-armed and the counter is left as it was.
         TimerCheckDB.Enabled = False
@@ -481,7 +536,7 @@ Partial Public Class Form1
         End Try
     End Function
 
-    Private Sub NegativeCardNoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NegativeCardNoToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NegativeCardNoToolStripMenuItem.Click
         If MsgBox("Are you sure to update the card no now ?", MsgBoxStyle.OkCancel, "Card No") = MsgBoxResult.Cancel Then
             Exit Sub
         End If
@@ -566,7 +621,7 @@ Partial Public Class Form1
 
     End Function
 
-    Private Sub ShowRecordCountToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowRecordCountToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowRecordCountToolStripMenuItem.Click
         Dim IRecordCount As Integer
         Try
 
@@ -589,7 +644,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub ClearTableTransactionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ClearTableTransactionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearTableTransactionToolStripMenuItem.Click
         ' Any answer other than Yes leaves the table untouched.
         If MsgBox("Are you sure to reset or delete all the transaction data ? ", MsgBoxStyle.YesNo, "Confirm Dialog") <> MsgBoxResult.Yes Then Exit Sub
         Dim sqlConnect As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
@@ -611,7 +666,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub AutoInsertEventToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AutoInsertEventToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoInsertEventToolStripMenuItem.Click
         ' Runs 11 times. DoEvents is skipped only when i Mod 100 is 0, which in this range is just
         ' i = 0.
         For i As Integer = 0 To 10
@@ -624,7 +679,7 @@ Partial Public Class Form1
         MsgBox("finish")
     End Sub
 
-    Private Sub AutoInsertAlarmEventToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AutoInsertAlarmEventToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoInsertAlarmEventToolStripMenuItem.Click
         ' Runs 3 times, with the same DoEvents rule as the loop above.
         For i As Integer = 0 To 2
             SaveTrans(408, "192.168.1.118", 0, 2008, 10, 13, 9, 10, 20, 1, 37)

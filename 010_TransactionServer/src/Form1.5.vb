@@ -11,7 +11,7 @@ Partial Public Class Form1
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
 
     Dim ShowDownCoounter As Integer
-    Sub TimerGT_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Sub TimerGT_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerGT.Tick
         ' The timer stays off for the whole pass and is turned back on after the Try, even after
         ' an error. The next pass therefore starts a full interval after this one ends.
         TimerGT.Enabled = False
@@ -432,7 +432,7 @@ Partial Public Class Form1
     ''' The controls and TimerDateTime are off while SendDateTime runs on the UI thread. This stops
     ''' the sync from being started twice or overlapping the clock timer.
     ''' </summary>
-    Private Sub btnSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSync_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSync.Click
         TabControl1.SelectedIndex = 0
         ControllerDateToolStripMenuItem.Enabled = False
         btnSync.Enabled = False
@@ -444,7 +444,7 @@ Partial Public Class Form1
         btnSync.Enabled = True
     End Sub
 
-    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Dim FrmLogout As New FrmLogout
         FrmLogout.SetParent(Me)
         FrmLogout.txtID.Focus()

@@ -27,6 +27,8 @@ Partial Public Class Form1
     Dim ReceivedStatus As Integer
     Dim boolForceRestart As Boolean
     Const READ_BUFFER_SIZE As Integer = 255
+    Const PORT_NUM As Integer = 2003           ' the controllers' UDP command port
+    Dim CCTVClient As TcpClient
 
 #End Region
 
@@ -35,7 +37,7 @@ Partial Public Class Form1
     Friend WithEvents TimerDeleteGroupCard As System.Windows.Forms.Timer
     Friend WithEvents ListViewFP As System.Windows.Forms.ListView
 
-    Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
         ListView1.Items.Clear()
         Me.Cursor = Cursors.WaitCursor
 
@@ -75,12 +77,12 @@ Partial Public Class Form1
         btnReset.Enabled = True
     End Sub
 
-    Private Sub AboutUsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AboutUsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutUsToolStripMenuItem.Click
         Dim objAboutUs As New FrmAboutUs
         objAboutUs.Show()
     End Sub
 
-    Private Sub TimerCheckDoorStatus_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerCheckDoorStatus_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckDoorStatus.Tick
 
     End Sub
     Public Sub RefreshDoorStatus()
@@ -219,21 +221,37 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub btnDoorStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDoorStatus_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDoorStatus.Click
         TabControl1.SelectedIndex = 1
         Me.Cursor = Cursors.WaitCursor
         RefreshDoorStatus()
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub btnLiveTrans_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnLiveTrans_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLiveTrans.Click
         TabControl1.SelectedIndex = 0
     End Sub
 
-    Private Sub InsertVisitorDBToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub InsertVisitorDBToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertVisitorDBToolStripMenuItem.Click
+        Dim objInsertVisitor As New frmInsertVisitor
+        objInsertVisitor.ShowDialog()
     End Sub
 
-    Private Sub TimerDeleteGroupCard_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ControllerDateToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ControllerDateToolStripMenuItem.Click
+        SendDateTime()
+    End Sub
+
+    Private Sub CardAuditToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CardAuditToolStripMenuItem.Click
+        Dim objCardAudit As New DBCardAudit
+        objCardAudit.ShowDialog()
+    End Sub
+
+    Private Sub BackupToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackupToolStripMenuItem.Click
+        Dim objBackup As New FrmBackup
+        objBackup.ShowDialog()
+    End Sub
+
+    Private Sub TimerDeleteGroupCard_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerDeleteGroupCard.Tick
         ' Stops the timer while this handler runs. The DoEvents calls below pump messages, and a
         ' tick could otherwise start this handler again partway through a run.
         TimerDeleteGroupCard.Enabled = False
@@ -417,13 +435,13 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
         Dim objdatabase As New FrmDB
         objdatabase.ShowDialog()
     End Sub
 
 
-    Private Sub PreferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PreferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreferencesToolStripMenuItem.Click
         Dim objPraa As New Preferences
         objPraa.SetParent(Me)
         objPraa.ShowDialog()
@@ -460,6 +478,50 @@ Partial Public Class Form1
             Return False
         End Try
     End Function
+
+    ''' <summary>
+    ''' Sends the server's date and time to every controller loaded by Reset and lists each result in
+    ''' ListView1.
+    ''' </summary>
+    Public Sub SendDateTime()
+        GlobalSendDateTime = True
+        For Each dr As DataRow In objDTController.Rows
+            Dim aErr As String = ""
+            If JSendDateTime(dr("IP").ToString, 0, aErr) Then
+                Showlist("Sync Date Time : " & dr("Controller").ToString & " (" & dr("IP").ToString & ")")
+            Else
+                Showlist("Sync Date Time Fail : " & dr("Controller").ToString & " (" & dr("IP").ToString & ") " & aErr)
+            End If
+        Next
+        GlobalSendDateTime = False
+    End Sub
+
+    ''' <summary>
+    ''' Connects to the CCTV alarm receiver at CCTVIP:CCTVPortNo. Returns False when it can't be reached.
+    ''' </summary>
+    Public Function StartCCTVNuuo() As Boolean
+        StopCCTVNuuo()
+        Try
+            CCTVClient = New TcpClient(My.Settings.CCTVIP, CInt(Val(My.Settings.CCTVPortNo)))
+            Return True
+        Catch ex As Exception
+            SystemLog("Start CCTV : " & ex.Message.ToString)
+            Return False
+        End Try
+    End Function
+
+    Public Sub StopCCTVNuuo()
+        If CCTVClient IsNot Nothing Then CCTVClient.Close()
+        CCTVClient = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Sends one event line to the CCTV receiver. Throws when the CCTV service is not started.
+    ''' </summary>
+    Public Sub SendData(ByVal Data As String)
+        Dim aBytes As Byte() = Encoding.UTF8.GetBytes(Data & vbCrLf)
+        CCTVClient.GetStream().Write(aBytes, 0, aBytes.Length)
+    End Sub
 
     Public Function JSendDateTime(ByVal IP As String, ByVal DoorID As Integer, ByRef err As String) As Boolean
         Dim ReceivedStatus As Integer
@@ -614,7 +676,7 @@ Partial Public Class Form1
 
     End Function
 
-    Private Sub ImportToolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ImportToolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportToolToolStripMenuItem.Click
         Dim objImportExcel As New ImportExcel
         objImportExcel.ShowDialog()
     End Sub
@@ -624,7 +686,7 @@ Partial Public Class Form1
     ''' tick interval shorter than 60 seconds restarts the server more than once within the same
     ''' minute.
     ''' </summary>
-    Private Sub TimerCheckRestart_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerCheckRestart_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckRestart.Tick
         Try
             Dim I As Integer = 1
             Dim dt As DateTime
@@ -653,7 +715,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
         TabControl1.SelectedIndex = 2
         Me.Cursor = Cursors.WaitCursor
         RefreshFPStatus()

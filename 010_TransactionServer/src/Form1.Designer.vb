@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class Form1
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -17,6 +33,8 @@ Partial Class Form1
         Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.PreferencesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ImportToolToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.CardAuditToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.BackupToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.HelpToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.AboutUsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -105,7 +123,7 @@ Partial Class Form1
         '
         'FileMenu
         '
-        Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ControllerDateToolStripMenuItem, Me.btnEnable, Me.btnDisable, Me.ClearEventListToolStripMenuItem, Me.ToolStripMenuItem1, Me.PreferencesToolStripMenuItem, Me.ImportToolToolStripMenuItem, Me.ExitToolStripMenuItem})
+        Me.FileMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ControllerDateToolStripMenuItem, Me.btnEnable, Me.btnDisable, Me.ClearEventListToolStripMenuItem, Me.ToolStripMenuItem1, Me.PreferencesToolStripMenuItem, Me.ImportToolToolStripMenuItem, Me.CardAuditToolStripMenuItem, Me.BackupToolStripMenuItem, Me.ExitToolStripMenuItem})
         Me.FileMenu.ImageTransparentColor = System.Drawing.SystemColors.ActiveBorder
         Me.FileMenu.Name = "FileMenu"
         Me.FileMenu.Size = New System.Drawing.Size(53, 20)
@@ -152,6 +170,18 @@ Partial Class Form1
         Me.ImportToolToolStripMenuItem.Name = "ImportToolToolStripMenuItem"
         Me.ImportToolToolStripMenuItem.Size = New System.Drawing.Size(185, 22)
         Me.ImportToolToolStripMenuItem.Text = "&Import Tool"
+        '
+        'CardAuditToolStripMenuItem
+        '
+        Me.CardAuditToolStripMenuItem.Name = "CardAuditToolStripMenuItem"
+        Me.CardAuditToolStripMenuItem.Size = New System.Drawing.Size(185, 22)
+        Me.CardAuditToolStripMenuItem.Text = "Card &Audit"
+        '
+        'BackupToolStripMenuItem
+        '
+        Me.BackupToolStripMenuItem.Name = "BackupToolStripMenuItem"
+        Me.BackupToolStripMenuItem.Size = New System.Drawing.Size(185, 22)
+        Me.BackupToolStripMenuItem.Text = "&Backup"
         '
         'ExitToolStripMenuItem
         '
@@ -637,5 +667,65 @@ Partial Class Form1
         Me.PerformLayout()
 
     End Sub
+
+    Friend WithEvents MenuStrip As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileMenu As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClearEventListToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PreferencesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportToolToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CardAuditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BackupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AboutUsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HotFixToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NegativeCardNoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TesterMenuToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowRecordCountToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClearTableTransactionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InternalTestToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoInsertEventToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SMOToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoInsertAlarmEventToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InsertVisitorDBToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents c_menu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmnuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lblDateimeT As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents NotifyIcon1 As System.Windows.Forms.NotifyIcon
+    Friend WithEvents TimerCheckNewController As System.Windows.Forms.Timer
+    Friend WithEvents timersys As System.Windows.Forms.Timer
+    Friend WithEvents TimerSaveImage As System.Windows.Forms.Timer
+    Friend WithEvents TimerGoTo As System.Windows.Forms.Timer
+    Friend WithEvents tbrMainMenu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btnLiveTrans As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnDoorStatus As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnClose As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents ColumnHeader1 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader6 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader7 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents ColumnHeader12 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader8 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader11 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader9 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader10 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents ColumnHeader13 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader14 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader15 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader18 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents TimerCheckDoorStatus As System.Windows.Forms.Timer
+    Friend WithEvents TimerCheckRestart As System.Windows.Forms.Timer
 
 End Class

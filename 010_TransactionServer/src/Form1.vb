@@ -20,6 +20,57 @@ Partial Public Class Form1
 
 
     ''' <summary>
+    ''' Once the main window is up: creates the SDK objects, puts the server online, loads and
+    ''' registers the controllers as Reset does, and starts the background timers that the settings
+    ''' turn on. With the database down the server stays offline, as the Enable button leaves it.
+    ''' </summary>
+    Private Sub Form1_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        DB_Name = New SqlConnectionStringBuilder(My.Settings.ConnStr).InitialCatalog
+        objDTController = New DataTable("Controller")
+        objDTController.Columns.Add("Controller")
+        objDTController.Columns.Add("IP")
+        objDTController.Columns.Add("Mac")
+        objDTController.PrimaryKey = New DataColumn() {objDTController.Columns("Controller")}
+        udpClient = New System.Net.Sockets.UdpClient(CInt(My.Settings.UDPPortDateTime))
+        udpClientVD = New System.Net.Sockets.UdpClient(CInt(My.Settings.UDPPortDeleteVCard))
+        TransServerObj = New FalcoTransactionsServer
+        transobj = New FalcoTransactionsClient
+
+        btnEnable_Click(btnEnable, EventArgs.Empty)
+        If TransServerObj.Active Then btnReset_Click(btnReset, EventArgs.Empty)
+
+        If Val(My.Settings.ChkSendDateTime) > 0 Then
+            TimerDateTime.Interval = CInt(Val(My.Settings.ChkSendDateTime) * 60000)
+            TimerDateTime.Enabled = True
+        End If
+        TimerGT.Enabled = My.Settings.GTMode = "Yes" Or My.Settings.GTMode = "True"
+        TimerScheduleBackup.Enabled = CBool(My.Settings.ScheduleBackup)
+        TimerDataClear.Enabled = CBool(My.Settings.EventGeneralClear) Or CBool(My.Settings.EventEntryExitClear) Or CBool(My.Settings.AuditTrialClear)
+        TimerDeleteGroupCard.Enabled = Not My.Settings.DisableDeleteVisitorCard
+        TimerCheckRestart.Enabled = My.Settings.RestartEnable
+        If My.Settings.CCTVAutoStart = "True" Then CCTVStatus = StartCCTVNuuo()
+    End Sub
+
+    ''' <summary>
+    ''' Ends the program: the server stops taking events and the tray icon is removed.
+    ''' </summary>
+    Public Sub CloseApp()
+        TransServerObj.Active = False
+        NotifyIcon1.Visible = False
+        Application.Exit()
+    End Sub
+
+    ''' <summary>
+    ''' Starts a new instance of the program and ends this one.
+    ''' </summary>
+    Public Sub RestartApp()
+        SystemLog("Restart TS Server")
+        TransServerObj.Active = False
+        NotifyIcon1.Visible = False
+        Application.Restart()
+    End Sub
+
+    ''' <summary>
     ''' This only starts the timer. Fetching happens on the tick.
     ''' </summary>
     Private Sub transobj_OnTransactionAvailable(ByRef aacknowledged As Boolean) Handles transobj.OnTransactionAvailable

@@ -165,7 +165,7 @@ Public Class FrmBackup
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub oBackup_PercentComplete1(ByVal Message As String, ByVal Percent As Integer)
+    Private Sub oBackup_PercentComplete1(ByVal Message As String, ByVal Percent As Integer) Handles oBackup.PercentComplete
         With PB1
             If Percent = 100 Then
                 .Value = 0

@@ -4,7 +4,13 @@ Imports System.IO
 Partial Public Class Preferences
     Inherits System.Windows.Forms.Form
 
-    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private mainForm As Form1
+
+    Public Sub SetParent(ByVal frm As Form1)
+        mainForm = frm
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         ' Checks run in field order and stop at the first empty field, focusing it. Nothing is
         ' stored until all five pass.
         If cboInstances.Text = "" Then
@@ -177,7 +183,7 @@ Partial Public Class Preferences
         Me.Close()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If cboInstances.Text = "" Then
             MsgBox("Please enter the Door Access DB Server Name ! ", MsgBoxStyle.Critical, "System")
             cboInstances.Focus()
@@ -274,7 +280,7 @@ Partial Public Class Preferences
         End Try
     End Function
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Me.Cursor = Cursors.WaitCursor
         Try
             Dim msg As String
@@ -314,11 +320,11 @@ Partial Public Class Preferences
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub txtFVMSLoginID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtFVMSLoginID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFVMSLoginID.TextChanged
 
     End Sub
 
-    Private Sub btnTestFVMS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnTestFVMS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestFVMS.Click
 
         If cboInstances2.Text = "" Then
             MsgBox("Please enter the Visitor Management System SQL Server Name ! ", MsgBoxStyle.Critical, "System")
@@ -368,7 +374,7 @@ Partial Public Class Preferences
 
     End Sub
 
-    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
 
 
         If txtCCTVIP.Text = "" Then
@@ -415,7 +421,7 @@ Partial Public Class Preferences
     End Sub
 
 
-    Private Sub btnsync_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnsync_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnsync.Click
         Try
             Dim Result As String
             ' Record fields in order: fixed "00001", TextBox2, TextBox1, four-digit year, then
@@ -429,7 +435,7 @@ Partial Public Class Preferences
         End Try
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         With dlgFolder
 
             .Description = "Please select the target default folder where you want the data to be exported."
@@ -440,7 +446,7 @@ Partial Public Class Preferences
         End With
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
 
         If Me.StartDate.Value > Me.EndDate.Value Then
             MsgBox("Invalid date . Date From are greater than Date To !", MsgBoxStyle.Information, "System")
