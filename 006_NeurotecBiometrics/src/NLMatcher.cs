@@ -4,16 +4,6 @@ using System.Runtime.InteropServices;
 namespace Neurotec.Biometrics
 {
 	/// <summary>
-	/// Values are sent as int through ParameterMatchingSpeed and must match the native codes.
-	/// </summary>
-	[Serializable]
-	public enum NlmSpeed
-	{
-		Low = 0,
-		High = 256
-	}
-
-	/// <summary>
 	/// Same lifetime and KeepAlive pattern as NFMatcher, but this engine returns scores as double
 	/// and gives no match details.
 	/// </summary>
