@@ -1,0 +1,208 @@
+Imports System.Data
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Starts what the program needs, once for all the tests: the SQL Server stand-in on a fresh data
+''' folder, then Form1 on a UI thread of its own, as the program's start does. The tests drive the
+''' program through it and answer its message boxes.
+''' </summary>
+Public Class AppHost
+    Implements IDisposable
+
+    Public Shared ReadOnly Root As String = FindRoot()
+    Public Shared ReadOnly Data As String = Path.Combine(Path.GetTempPath(), "ts-tests-" & Guid.NewGuid().ToString("N"))
+    Public Const Password As String = "YOUR_DB_PASSWORD"
+    Friend ReadOnly Settings As Global.TransactionServer.My.MySettings = Global.TransactionServer.My.MySettings.Default
+    Public Form As Form1
+    Private sqlServer As Process
+    Private ReadOnly answered As New HashSet(Of Form)
+
+    Public Sub New()
+        Directory.CreateDirectory(Data)
+        Settings.Reset()
+        Settings.TALogLocation = Path.Combine(Data, "att") & "/"
+        StartSqlServer()
+        Dim ready As New ManualResetEvent(False)
+        Dim ui As New Thread(Sub()
+                                 Form = New Form1()
+                                 AddHandler Form.Shown, Sub() ready.Set()
+                                 Application.Run(Form)
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
+        ui.Start()
+        If Not ready.WaitOne(120000) Then Throw New TimeoutException("Form1 did not start")
+    End Sub
+
+    Private Shared Function FindRoot() As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(dir, "AccessControl.sln"))
+            dir = Path.GetDirectoryName(dir.TrimEnd("/"c))
+        End While
+        Return dir
+    End Function
+
+    Public Sub StartSqlServer()
+        Dim dll As String = Directory.GetFiles(Path.Combine(Root, "stubs/sqlserver/bin"), "sqlserver.dll", SearchOption.AllDirectories)(0)
+        Dim args As String = """" & dll & """ --data """ & Path.Combine(Data, "db") & """ --schema """ & Path.Combine(Root, "010_TransactionServer/src/Database") & """ --user sa --password " & Password
+        sqlServer = Process.Start(New ProcessStartInfo("dotnet", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
+        While Not sqlServer.StandardOutput.ReadLine().StartsWith("READY")
+        End While
+    End Sub
+
+    Public Sub StopSqlServer()
+        sqlServer.Kill()
+        sqlServer.WaitForExit()
+        SqlConnection.ClearAllPools()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            Form.BeginInvoke(New Action(AddressOf Form.Close))
+        Catch ex As InvalidOperationException
+        End Try
+        StopSqlServer()
+    End Sub
+
+    ''' <summary>Runs f on the UI thread and returns its result.</summary>
+    Public Function Ui(Of T)(ByVal f As Func(Of T)) As T
+        Return CType(Form.Invoke(f), T)
+    End Function
+
+    Public Sub Ui(ByVal a As Action)
+        Form.Invoke(a)
+    End Sub
+
+    ''' <summary>Starts a on the UI thread without waiting for it (it may open a dialog).</summary>
+    Public Function Begin(ByVal a As Action) As IAsyncResult
+        Return Form.BeginInvoke(a)
+    End Function
+
+    ''' <summary>
+    ''' Waits for what Begin started to end, answering each message box it shows with the next of
+    ''' answers (the last one repeats; OK when none); returns the message boxes' texts.
+    ''' </summary>
+    Public Function Finish(ByVal started As IAsyncResult, ByVal ParamArray answers() As String) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim deadline As Date = Now.AddSeconds(90)
+        While Not started.IsCompleted
+            Dim text As String = Ui(Function() AnswerBox(If(answers.Length = 0, "OK", answers(Math.Min(texts.Count, answers.Length - 1)))))
+            If text IsNot Nothing Then texts.Add(text)
+            If Now > deadline Then Throw New TimeoutException("still running; messages: " & String.Join(" | ", texts))
+            Thread.Sleep(50)
+        End While
+        Form.EndInvoke(started)
+        Return texts
+    End Function
+
+    Public Function Run(ByVal a As Action, ByVal ParamArray answers() As String) As List(Of String)
+        Return Finish(Begin(a), answers)
+    End Function
+
+    ''' <summary>Waits for the next message box, answers it with button and returns its text.</summary>
+    Public Function Answer(Optional ByVal button As String = "OK") As String
+        Dim deadline As Date = Now.AddSeconds(90)
+        Do
+            Dim text As String = Ui(Function() AnswerBox(button))
+            If text IsNot Nothing Then Return text
+            If Now > deadline Then Throw New TimeoutException("no message box")
+            Thread.Sleep(50)
+        Loop
+    End Function
+
+    Private Function AnswerBox(ByVal button As String) As String
+        For Each f As Form In Application.OpenForms
+            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso answered.Add(f) Then
+                Dim text As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                For Each c As Control In f.Controls
+                    If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = button Then CType(c, Button).PerformClick()
+                Next
+                Return text
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>Waits until a form of type T is shown and returns it.</summary>
+    Public Function WaitFor(Of T As Form)() As T
+        Dim deadline As Date = Now.AddSeconds(60)
+        Do
+            Dim found As T = Ui(Function() Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible))
+            If found IsNot Nothing Then Return found
+            If Now > deadline Then Throw New TimeoutException("no " & GetType(T).Name)
+            Thread.Sleep(50)
+        Loop
+    End Function
+
+    ''' <summary>Runs a statement on the program's database, values as @p0, @p1 ...; returns the first value.</summary>
+    Public Function Sql(ByVal query As String, ByVal ParamArray values() As Object) As Object
+        Using conn As New SqlConnection(Settings.ConnStr)
+            conn.Open()
+            Dim cmd As New SqlCommand(query, conn)
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Brings a database that a test took offline back online.</summary>
+    Public Sub SetOnline(ByVal db As String)
+        Using conn As New SqlConnection(Settings.ConnStr.Replace("database=DataDB", "database=master"))
+            conn.Open()
+            Dim cmd As New SqlCommand("ALTER DATABASE " & db & " SET ONLINE", conn)
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public Function Rows(ByVal query As String, ByVal ParamArray values() As Object) As DataTable
+        Using conn As New SqlConnection(Settings.ConnStr)
+            Dim da As New SqlDataAdapter(query, conn)
+            For i As Integer = 0 To values.Length - 1
+                da.SelectCommand.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Dim dt As New DataTable
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    ''' <summary>Runs stubs/controller with args and returns its output.</summary>
+    Public Shared Function Controller(ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim output As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return output
+    End Function
+
+    ''' <summary>Starts stubs/controller listening on ip:2003; its printed lines arrive in lines.</summary>
+    Public Shared Function ListenController(ByVal ip As String, ByVal lines As List(Of String), Optional ByVal cards As String = Nothing) As Process
+        Dim p As Process = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ listen --ip " & ip & If(cards Is Nothing, "", " --cards """ & cards & """")) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler p.OutputDataReceived, Sub(s, e)
+                                             If e.Data IsNot Nothing Then SyncLock lines : lines.Add(e.Data) : End SyncLock
+                                         End Sub
+        p.BeginOutputReadLine()
+        Dim deadline As Date = Now.AddSeconds(10)
+        While Not lines.Exists(Function(l) l.StartsWith("LISTENING")) AndAlso Now < deadline
+            Thread.Sleep(50)
+        End While
+        Return p
+    End Function
+
+    ''' <summary>Waits until cond holds or the time is up; returns cond.</summary>
+    Public Shared Function WaitUntil(ByVal cond As Func(Of Boolean), Optional ByVal seconds As Integer = 20) As Boolean
+        Dim deadline As Date = Now.AddSeconds(seconds)
+        While Not cond() AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Return cond()
+    End Function
+End Class
+
+<CollectionDefinition("App")>
+Public Class AppCollection
+    Implements ICollectionFixture(Of AppHost)
+End Class
