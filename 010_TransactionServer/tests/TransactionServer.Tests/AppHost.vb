@@ -137,6 +137,37 @@ Public Class AppHost
         Loop
     End Function
 
+    ''' <summary>
+    ''' Empties the tables a test fills, adds the given controllers (tag name, IP, MAC; door 1) and
+    ''' presses Reset so that they are registered; leaves the server online.
+    ''' </summary>
+    Public Sub Prepare(ByVal ParamArray controllers()() As String)
+        For Each table As String In {"Controller", "tblTransaction", "tblTransactionLive", "tblTransaction4", "CardDB", "TrCode", "Table42", "Table43", "VisitorDetails", "VisitorDetailsTmp"}
+            Sql("DELETE FROM " & table)
+        Next
+        ' A fresh start: the program keeps every controller that Reset has loaded.
+        Ui(Sub() CType(GetType(Form1).GetField("objDTController", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form), DataTable).Rows.Clear())
+        For Each c As String() In controllers
+            Sql("INSERT INTO Controller(TagName, Controller_01, Controller_02, Controller_09) VALUES (@p0, @p1, '1', @p2)", c(0), c(1), c(2))
+        Next
+        Run(Sub() Form.btnReset.PerformClick())
+        If Not Ui(Function() Form.TransServerObj.Active) Then Run(Sub() Form.btnEnable.PerformClick())
+    End Sub
+
+    ''' <summary>Sends a controller event (code in hex) from stubs/controller at ip.</summary>
+    Public Shared Function SendEvent(ByVal ip As String, ByVal mac As String, ByVal card As Long, ByVal code As String, ByVal time As Date) As String
+        Return Controller("event --ip " & ip & " --mac " & mac & " --door 1 --card " & card & " --code " & code & " --time " & Chr(34) & time.ToString("yyyy-MM-dd HH:mm:ss") & Chr(34))
+    End Function
+
+    Public Shared Function Texts(ByVal item As ListViewItem) As String()
+        Return item.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()
+    End Function
+
+    ''' <summary>The texts of the first row of ListView1 whose card column is card, or Nothing.</summary>
+    Public Function ListRow(ByVal card As String) As String()
+        Return Ui(Function() Form.ListView1.Items.Cast(Of ListViewItem)().Where(Function(i) i.SubItems(3).Text = card).Select(Function(i) Texts(i)).FirstOrDefault())
+    End Function
+
     ''' <summary>Runs a statement on the program's database, values as @p0, @p1 ...; returns the first value.</summary>
     Public Function Sql(ByVal query As String, ByVal ParamArray values() As Object) As Object
         Using conn As New SqlConnection(Settings.ConnStr)

@@ -14,20 +14,13 @@ Public Class EventTests
 
     Public Sub New(ByVal app As AppHost)
         Me.app = app
-        app.Sql("DELETE FROM Controller")
-        app.Sql("DELETE FROM tblTransaction")
-        app.Sql("DELETE FROM tblTransactionLive")
-        app.Sql("DELETE FROM CardDB")
-        app.Sql("DELETE FROM TrCode")
-        app.Sql("INSERT INTO Controller(TagName, Controller_01, Controller_02, Controller_09) VALUES ('Main Door', @p0, '1', @p1)", IP, MAC)
+        app.Prepare({"Main Door", IP, MAC})
         app.Sql("INSERT INTO CardDB(CardNo, NAME) VALUES ('0000000123', 'Alice Tan')")
         app.Sql("INSERT INTO TrCode(Code, TRANSACTIONS) VALUES ('C0', 'Valid Card Entry')")
-        app.Run(Sub() app.Form.btnReset.PerformClick())
-        If Not app.Ui(Function() app.Form.TransServerObj.Active) Then app.Run(Sub() app.Form.btnEnable.PerformClick())
     End Sub
 
     Private Shared Function Send(ByVal card As Integer, ByVal time As Date, Optional ByVal ip As String = IP, Optional ByVal mac As String = MAC) As String
-        Return AppHost.Controller("event --ip " & ip & " --mac " & mac & " --door 1 --card " & card & " --code 30 --time """ & time.ToString("yyyy-MM-dd HH:mm:ss") & """")
+        Return AppHost.SendEvent(ip, mac, card, "30", time)
     End Function
 
     Private Function Stored() As Integer
@@ -35,7 +28,7 @@ Public Class EventTests
     End Function
 
     Private Function ListRow(ByVal card As String) As String()
-        Return app.Ui(Function() app.Form.ListView1.Items.Cast(Of ListViewItem)().Where(Function(i) i.SubItems(3).Text = card).Select(Function(i) i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()).FirstOrDefault())
+        Return app.ListRow(card)
     End Function
 
     ' T2: an event for a card in CardDB is listed with the card's name and the transaction text, and
