@@ -22,19 +22,28 @@ Public Class AppHost
 
     Public Sub New()
         Directory.CreateDirectory(Data)
-        Settings.Reset()
+        ' The program's settings start from their defaults, whatever an earlier run saved.
+        For Each p As Configuration.SettingsProperty In Settings.Properties
+            If p.DefaultValue IsNot Nothing Then Settings(p.Name) = ComponentModel.TypeDescriptor.GetConverter(p.PropertyType).ConvertFromInvariantString(CStr(p.DefaultValue))
+        Next
         Settings.TALogLocation = Path.Combine(Data, "att") & "/"
         StartSqlServer()
         Dim ready As New ManualResetEvent(False)
+        Dim failure As Exception = Nothing
         Dim ui As New Thread(Sub()
-                                 Form = New Form1()
-                                 AddHandler Form.Shown, Sub() ready.Set()
-                                 Application.Run(Form)
+                                 Try
+                                     Form = New Form1()
+                                     AddHandler Form.Shown, Sub() ready.Set()
+                                     Application.Run(Form)
+                                 Catch ex As Exception
+                                     failure = ex
+                                     ready.Set()
+                                 End Try
                              End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.IsBackground = True
         ui.Start()
-        If Not ready.WaitOne(120000) Then Throw New TimeoutException("Form1 did not start")
+        If Not ready.WaitOne(120000) OrElse failure IsNot Nothing Then Throw New InvalidOperationException("Form1 did not start", failure)
     End Sub
 
     Private Shared Function FindRoot() As String
