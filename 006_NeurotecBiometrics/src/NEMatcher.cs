@@ -63,7 +63,7 @@ namespace Neurotec.Biometrics
 		/// The native call takes the destination first and the source second, the reverse of this
 		/// method's parameter order.
 		/// </summary>
-		public static void CopyParameters(NLMatcher sourceMatcher, NEMatcher destinationMatcher)
+		public static void CopyParameters(NEMatcher sourceMatcher, NEMatcher destinationMatcher)
 		{
 			if (sourceMatcher == null) throw new ArgumentNullException("sourceMatcher");
 			if (destinationMatcher == null) throw new ArgumentNullException("destinationMatcher");
@@ -474,9 +474,7 @@ namespace Neurotec.Biometrics
 
 			// The record must be read before the nested pointer in data is checked below.
 			Update();
-			// The (int) cast truncates addresses to 32 bits, so this walk only works in a 32-bit
-			// process. Example: 12 bytes for two ints and a pointer on 32-bit.
-			pData = (IntPtr)((int)pData + Marshal.SizeOf(typeof(IrisMatchDetailsData)));
+			pData = (IntPtr)(pData.ToInt64() + Marshal.SizeOf(typeof(IrisMatchDetailsData)));
 			this.nfmMatchDetails = data.NemMatchDetails == IntPtr.Zero ? null : new IrisNemMatchDetails(data.NemMatchDetails, owner);		
 		}
 

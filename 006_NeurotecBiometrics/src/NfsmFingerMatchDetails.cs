@@ -79,9 +79,7 @@ namespace Neurotec.Biometrics
 			this.pData = pData;
 
 			Update();
-			// The (int) cast truncates addresses to 32 bits, so this pointer walk works only in a
-			// 32-bit process.
-			pData = (IntPtr)((int)pData + Marshal.SizeOf(typeof(FingerMatchDetailsData)));
+			pData = (IntPtr)(pData.ToInt64() + Marshal.SizeOf(typeof(FingerMatchDetailsData)));
 			this.nfmMatchDetails = data.NfmMatchDetails == IntPtr.Zero ? null : new FingerNfmMatchDetails(data.NfmMatchDetails, owner);		
 		}
 

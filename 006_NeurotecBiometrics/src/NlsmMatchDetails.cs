@@ -92,13 +92,13 @@ namespace Neurotec.Biometrics
 		[DllImport("NMatcher.dll", EntryPoint = "NlsmMatchDetailsDeserializeFromStream")]
 		private static extern int NlsmMatchDetailsDeserializeFromStream(IntPtr hStream, out IntPtr pMatchDetails);
 
-		public static NemMatchDetails Deserialize(Stream stream)
+		public static NlsmMatchDetails Deserialize(Stream stream)
 		{
 			using (NStream nStream = NStream.FromStream(stream, false))
 			{
 				IntPtr pMatchDetails;
 				NResult.Check(NlsmMatchDetailsDeserializeFromStream(nStream.Handle, out pMatchDetails));
-				return new NemMatchDetails(pMatchDetails, true);
+				return new NlsmMatchDetails(pMatchDetails, true);
 			}
 		}
 

@@ -75,9 +75,8 @@ namespace Neurotec.Biometrics
 				NERecordInfo.InfoData info = new NERecordInfo.InfoData();
 				Marshal.PtrToStructure(data, info);
 				// Advances the cursor by exactly one marshaled record struct, so consecutive calls
-				// walk a contiguous native array; the int cast truncates addresses on 64-bit
-				// processes.
-				data = (IntPtr)((int)data + Marshal.SizeOf(typeof(NERecordInfo.InfoData)));
+				// walk a contiguous native array.
+				data = (IntPtr)(data.ToInt64() + Marshal.SizeOf(typeof(NERecordInfo.InfoData)));
 				return info;
 			}
 

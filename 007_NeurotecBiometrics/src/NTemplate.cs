@@ -784,7 +784,7 @@ namespace Neurotec.Biometrics
 			}
 		}
 
-		public NETemplate AddIrisesCopy(NLTemplate srcIrises)
+		public NETemplate AddIrisesCopy(NETemplate srcIrises)
 		{
 			if (srcIrises == null)
 			{
