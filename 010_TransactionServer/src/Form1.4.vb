@@ -477,8 +477,8 @@ Partial Public Class Form1
         End Try
     End Function
     Private Sub TimerCheckDB_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckDB.Tick
-        ' The timer stays off unless the counter is still below 5. After a failed reconnect it is
-        ' not re-armed and the counter is left as it was.
+        ' The timer stays off while a reconnect is tried. It is re-armed while the counter is still
+        ' below 5 and after a failed reconnect, so the next tick tries again.
         TimerCheckDB.Enabled = False
         Call SystemLog("DB Down ! ")
         ' Reconnect is tried only once SQLFailConnectCounter reaches 5. Below that the timer is
@@ -510,6 +510,7 @@ Partial Public Class Form1
                 btnEnable.Enabled = True
                 btnDisable.Enabled = False
                 lblStatus.Text = "Status : Offline"
+                TimerCheckDB.Enabled = True
             Finally
                 conn.Close()
             End Try

@@ -71,8 +71,8 @@ Public Class AlertTests
             Assert.Contains("DAS SMS Notification:Alert Door - Valid Card Entry Date:" & Now.ToString("yyyy/MM/dd"), sms)
             Assert.Contains("CardNo:0000000555", sms)
         Finally
-            smtp.Kill()
-            gsm.Kill()
+            AppHost.Stop(smtp)
+            AppHost.Stop(gsm)
         End Try
     End Sub
 End Class

@@ -27,6 +27,18 @@ Public Class AppHost
             If p.DefaultValue IsNot Nothing Then Settings(p.Name) = ComponentModel.TypeDescriptor.GetConverter(p.PropertyType).ConvertFromInvariantString(CStr(p.DefaultValue))
         Next
         Settings.TALogLocation = Path.Combine(Data, "att") & "/"
+        ' The clock starts at the next 23:00, so that the duties of the last half hour of the day
+        ' run only when a test moves the clock on to them, and no test crosses midnight.
+        AdvanceClock(If(Now.Hour < 23, Now.Date, Now.Date.AddDays(1)).AddHours(23))
+        ' Duties whose timers the start turns on.
+        Settings.GTMode = "True"
+        Settings.RestartEnable = True
+        Settings.ScheduleBackup = "True"
+        Settings.BackupLocation = Path.Combine(Data, "backup")
+        Directory.CreateDirectory(Settings.BackupLocation)
+        Settings.EventGeneralClear = "True"
+        Settings.EventEntryExitClear = "True"
+        Settings.AuditTrialClear = "True"
         StartSqlServer()
         Dim ready As New ManualResetEvent(False)
         Dim failure As Exception = Nothing
@@ -44,6 +56,22 @@ Public Class AppHost
         ui.IsBackground = True
         ui.Start()
         If Not ready.WaitOne(120000) OrElse failure IsNot Nothing Then Throw New InvalidOperationException("Form1 did not start", failure)
+    End Sub
+
+    Private clockOffset As TimeSpan = TimeSpan.FromSeconds(CLng(File.ReadAllText(Environment.GetEnvironmentVariable("FAKETIME_TIMESTAMP_FILE")).Trim()))
+
+    ''' <summary>
+    ''' Moves the clock of this process and of the processes it starts forward to time
+    ''' (libfaketime, preloaded into the test host, reads FAKETIME_TIMESTAMP_FILE). Timers and
+    ''' waits follow the clock, so it only ever moves forward.
+    ''' </summary>
+    Public Sub AdvanceClock(ByVal time As Date)
+        If time <= Now Then Return
+        clockOffset += time - Now
+        File.WriteAllText(Environment.GetEnvironmentVariable("FAKETIME_TIMESTAMP_FILE"), "+" & CLng(clockOffset.TotalSeconds) & vbLf)
+        While Now < time
+            Thread.Sleep(100)
+        End While
     End Sub
 
     Private Shared Function FindRoot() As String
@@ -231,6 +259,12 @@ Public Class AppHost
         End While
         Return p
     End Function
+
+    ''' <summary>Stops a process that a test started and waits until it has ended.</summary>
+    Public Shared Sub [Stop](ByVal p As Process)
+        p.Kill()
+        p.WaitForExit()
+    End Sub
 
     ''' <summary>Waits until cond holds or the time is up; returns cond.</summary>
     Public Shared Function WaitUntil(ByVal cond As Func(Of Boolean), Optional ByVal seconds As Integer = 20) As Boolean

@@ -50,7 +50,7 @@ Public Class DutyTests
             Assert.NotNull(app.ListRow("FFFFFFFFFF"))
             Assert.Equal("Sync Date Time : Main Door (" & IP & ")", app.ListRow("FFFFFFFFFF")(5))
         Finally
-            device.Kill()
+            AppHost.Stop(device)
         End Try
     End Sub
 
