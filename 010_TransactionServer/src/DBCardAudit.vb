@@ -134,7 +134,7 @@ Public Class DBCardAudit
                 End If
 
             Next
-            Marshal.ReleaseComObject(cmdDevice)
+            If Marshal.IsComObject(cmdDevice) Then Marshal.ReleaseComObject(cmdDevice)
             cn.Close()
 
             lblNormal.Text = TotalAbnormal

@@ -724,7 +724,7 @@ Public Class FrmDB
                 thWF.TimerAuto.Enabled = False
             End If
 
-            MsgBox(result - 1 & " records success deleted .")
+            MsgBox(result & " records success deleted .")
 
             If Not thWF Is Nothing Then
                 thWF.TimerAuto.Enabled = False

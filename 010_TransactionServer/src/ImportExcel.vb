@@ -1031,7 +1031,7 @@ Public Class ImportExcel
             ' The default value of HKCR\Excel.Application\CurVer names the registered Excel
             ' version, such as "Excel.Application.14", and the empty SubKey reads that default
             ' value. When the key is missing, Nothing is returned.
-            lpKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("\Excel.Application\CurVer", False)
+            lpKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("Excel.Application\CurVer", False)
 
             'Nothing? then nothing
             If lpKey Is Nothing Then

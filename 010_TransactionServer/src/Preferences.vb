@@ -510,14 +510,14 @@ Partial Public Class Preferences
             ' Tables(0) below is the same "RTransaction" table, the only one the adapter filled.
             For yearNum = 0 To ds.Tables("RTransaction").Rows.Count - 1 Step 1
                 TypePointing = ""
-                If ds.Tables(0).Rows(yearNum)("UnitNo").ToString = "C0" Then
+                If ds.Tables(0).Rows(yearNum)("TrCode").ToString = "C0" Then
                     TypePointing = "I"
                 Else
                     TypePointing = "O"
                 End If
                 ' Output line: UnitNo,I/O,TrDate,TrTime,CardNo,Region. Region comes from a left
                 ' join, so a card missing from CardDB ends the line with an empty field, e.g.
-                ' "C0,I,<date>,<time>,1234,".
+                ' "1,I,<date>,<time>,1234,".
                 lin = ds.Tables(0).Rows(yearNum)("UnitNo").ToString & ","
                 lin = lin & TypePointing & ","
                 lin = lin & ds.Tables(0).Rows(yearNum)("TrDate").ToString & ","

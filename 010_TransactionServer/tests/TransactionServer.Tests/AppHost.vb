@@ -22,23 +22,10 @@ Public Class AppHost
 
     Public Sub New()
         Directory.CreateDirectory(Data)
-        ' The program's settings start from their defaults, whatever an earlier run saved.
-        For Each p As Configuration.SettingsProperty In Settings.Properties
-            If p.DefaultValue IsNot Nothing Then Settings(p.Name) = ComponentModel.TypeDescriptor.GetConverter(p.PropertyType).ConvertFromInvariantString(CStr(p.DefaultValue))
-        Next
-        Settings.TALogLocation = Path.Combine(Data, "att") & "/"
         ' The clock starts at the next 23:00, so that the duties of the last half hour of the day
         ' run only when a test moves the clock on to them, and no test crosses midnight.
         AdvanceClock(If(Now.Hour < 23, Now.Date, Now.Date.AddDays(1)).AddHours(23))
-        ' Duties whose timers the start turns on.
-        Settings.GTMode = "True"
-        Settings.RestartEnable = True
-        Settings.ScheduleBackup = "True"
-        Settings.BackupLocation = Path.Combine(Data, "backup")
-        Directory.CreateDirectory(Settings.BackupLocation)
-        Settings.EventGeneralClear = "True"
-        Settings.EventEntryExitClear = "True"
-        Settings.AuditTrialClear = "True"
+        ResetSettings()
         StartSqlServer()
         Dim ready As New ManualResetEvent(False)
         Dim failure As Exception = Nothing
@@ -72,6 +59,25 @@ Public Class AppHost
         While Now < time
             Thread.Sleep(100)
         End While
+    End Sub
+
+    ''' <summary>
+    ''' Puts the program's settings back to their defaults, whatever an earlier run or test saved,
+    ''' with the attendance log in the test folder and the duties whose timers the start turns on.
+    ''' </summary>
+    Public Sub ResetSettings()
+        For Each p As Configuration.SettingsProperty In Settings.Properties
+            If p.DefaultValue IsNot Nothing Then Settings(p.Name) = ComponentModel.TypeDescriptor.GetConverter(p.PropertyType).ConvertFromInvariantString(CStr(p.DefaultValue))
+        Next
+        Settings.TALogLocation = Path.Combine(Data, "att") & "/"
+        Settings.GTMode = "True"
+        Settings.RestartEnable = True
+        Settings.ScheduleBackup = "True"
+        Settings.BackupLocation = Path.Combine(Data, "backup")
+        Directory.CreateDirectory(Settings.BackupLocation)
+        Settings.EventGeneralClear = "True"
+        Settings.EventEntryExitClear = "True"
+        Settings.AuditTrialClear = "True"
     End Sub
 
     Private Shared Function FindRoot() As String
@@ -163,6 +169,42 @@ Public Class AppHost
         Return Nothing
     End Function
 
+    ''' <summary>Clicks a button or link as a user would, after bringing its tab to the front.</summary>
+    Public Shared Sub Click(ByVal target As Control)
+        Dim c As Control = target
+        While c IsNot Nothing
+            If TypeOf c Is TabPage Then CType(c.Parent, TabControl).SelectedTab = CType(c, TabPage)
+            c = c.Parent
+        End While
+        If TypeOf target Is LinkLabel Then
+            Dim link As LinkLabel = CType(target, LinkLabel)
+            GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+        Else
+            CType(target, IButtonControl).PerformClick()
+        End If
+    End Sub
+
+    ''' <summary>Waits for a file dialog, types path as the file name and presses button.</summary>
+    Public Sub ChooseFile(ByVal path As String, ByVal button As String)
+        Dim dialog As Form = Nothing
+        WaitUntil(Function()
+                      dialog = Ui(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "DialogForm" AndAlso f.Visible))
+                      Return dialog IsNot Nothing
+                  End Function)
+        Ui(Sub()
+               Dim all As New List(Of Control)
+               Dim walk As Action(Of Control) = Sub(c)
+                                                    all.Add(c)
+                                                    For Each k As Control In c.Controls
+                                                        walk(k)
+                                                    Next
+                                                End Sub
+               walk(dialog)
+               all.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.")).Text = path
+               all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
+           End Sub)
+    End Sub
+
     ''' <summary>Waits until a form of type T is shown and returns it.</summary>
     Public Function WaitFor(Of T As Form)() As T
         Dim deadline As Date = Now.AddSeconds(60)
@@ -179,6 +221,12 @@ Public Class AppHost
     ''' presses Reset so that they are registered; leaves the server online.
     ''' </summary>
     Public Sub Prepare(ByVal ParamArray controllers()() As String)
+        ' Forms that a failed test left open are closed.
+        Ui(Sub()
+               For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o IsNot Form AndAlso o.Visible).ToList()
+                   f.Close()
+               Next
+           End Sub)
         For Each table As String In {"Controller", "tblTransaction", "tblTransactionLive", "tblTransaction4", "CardDB", "TrCode", "Table42", "Table43", "VisitorDetails", "VisitorDetailsTmp"}
             Sql("DELETE FROM " & table)
         Next
