@@ -4,13 +4,17 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Threading
 
+' The program and the SQL Server stand-in end with the test host (the stand-in when its input
+' closes). The tests that end the program run last, in a collection of their own.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCollectionOrderer("TransactionServer.Tests.ExitLast", "TransactionServer.Tests")>
+
 ''' <summary>
 ''' Starts what the program needs, once for all the tests: the SQL Server stand-in on a fresh data
 ''' folder, then Form1 on a UI thread of its own, as the program's start does. The tests drive the
 ''' program through it and answer its message boxes.
 ''' </summary>
 Public Class AppHost
-    Implements IDisposable
 
     Public Shared ReadOnly Root As String = FindRoot()
     Public Shared ReadOnly Data As String = Path.Combine(Path.GetTempPath(), "ts-tests-" & Guid.NewGuid().ToString("N"))
@@ -20,7 +24,11 @@ Public Class AppHost
     Private sqlServer As Process
     Private ReadOnly answered As New HashSet(Of Form)
 
+    ''' <summary>The one running program, shared by all the tests.</summary>
+    Public Shared Current As AppHost
+
     Public Sub New()
+        Current = Me
         Directory.CreateDirectory(Data)
         ' The clock starts at the next 23:00, so that the duties of the last half hour of the day
         ' run only when a test moves the clock on to them, and no test crosses midnight.
@@ -90,7 +98,7 @@ Public Class AppHost
 
     Public Sub StartSqlServer()
         Dim dll As String = Directory.GetFiles(Path.Combine(Root, "stubs/sqlserver/bin"), "sqlserver.dll", SearchOption.AllDirectories)(0)
-        Dim args As String = """" & dll & """ --data """ & Path.Combine(Data, "db") & """ --schema """ & Path.Combine(Root, "010_TransactionServer/src/Database") & """ --user sa --password " & Password
+        Dim args As String = """" & dll & """ --data """ & Path.Combine(Data, "db") & """ --schema """ & Path.Combine(Root, "010_TransactionServer/src/Database") & """ --user sa --password " & Password & " --stdin"
         sqlServer = Process.Start(New ProcessStartInfo("dotnet", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardInput = True})
         While Not sqlServer.StandardOutput.ReadLine().StartsWith("READY")
         End While
@@ -102,13 +110,6 @@ Public Class AppHost
         SqlConnection.ClearAllPools()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            Form.BeginInvoke(New Action(AddressOf Form.Close))
-        Catch ex As InvalidOperationException
-        End Try
-        StopSqlServer()
-    End Sub
 
     ''' <summary>Runs f on the UI thread and returns its result.</summary>
     Public Function Ui(Of T)(ByVal f As Func(Of T)) As T
@@ -327,4 +328,22 @@ End Class
 <CollectionDefinition("App")>
 Public Class AppCollection
     Implements ICollectionFixture(Of AppHost)
+End Class
+
+<CollectionDefinition("Exit")>
+Public Class ExitCollection
+    Implements ICollectionFixture(Of ExitHost)
+End Class
+
+''' <summary>The running program for the Exit collection: the one the App collection started.</summary>
+Public Class ExitHost
+    Public ReadOnly App As AppHost = If(AppHost.Current, New AppHost())
+End Class
+
+Public Class ExitLast
+    Implements Xunit.ITestCollectionOrderer
+
+    Public Function OrderTestCollections(ByVal collections As IEnumerable(Of Xunit.Abstractions.ITestCollection)) As IEnumerable(Of Xunit.Abstractions.ITestCollection) Implements Xunit.ITestCollectionOrderer.OrderTestCollections
+        Return collections.OrderBy(Function(c) c.DisplayName.EndsWith("Exit"))
+    End Function
 End Class
