@@ -50,7 +50,7 @@ Public Class ExitTests
         Next
         Dim program As Process = Process.Start(New ProcessStartInfo("mono", "TransactionServer.exe") With {.UseShellExecute = False})
         Try
-            Dim window As String = Run("xdotool", "search --sync --name ""^" & form.Text & "$""").Split(CChar(vbLf))(0)
+            Dim window As String = Run("timeout", "60 xdotool search --sync --name ""^" & form.Text & "$""").Split(CChar(vbLf))(0)
             Threading.Thread.Sleep(3000)
             Run("xdotool", "windowfocus --sync " & window)
             Run("xdotool", "key alt+s")
