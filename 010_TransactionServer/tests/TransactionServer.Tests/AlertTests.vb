@@ -20,23 +20,6 @@ Public Class AlertTests
         app.Sql("INSERT INTO TrCode(Code, TRANSACTIONS, TrCode_04, TrCode_05) VALUES ('CI', 'Valid Card Exit', '', 'False')")
     End Sub
 
-    ''' <summary>Starts a program whose output lines arrive in lines.</summary>
-    Private Shared Function Start(ByVal file As String, ByVal args As String, ByVal lines As List(Of String)) As Process
-        Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        AddHandler p.OutputDataReceived, Sub(s, e)
-                                             If e.Data IsNot Nothing Then SyncLock lines : lines.Add(e.Data) : End SyncLock
-                                         End Sub
-        p.BeginOutputReadLine()
-        Return p
-    End Function
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-    End Function
-
     Private Shared Function Text(ByVal lines As List(Of String)) As String
         SyncLock lines
             Return String.Join(vbLf, lines)
@@ -47,12 +30,12 @@ Public Class AlertTests
     ' sends neither.
     <Fact>
     Public Sub FlaggedCodeSendsEmailAndSms()
-        Dim port As Integer = FreePort()
+        Dim port As Integer = AppHost.FreePort()
         app.Sql("UPDATE Table39 SET Table39_10 = '127.0.0.1', Table39_31 = @p0, Table39_11 = 'FALSE', Table39_12 = 'alerts@example.com', Table39_13 = '', Table39_14 = 'TRUE', Table39_15 = 'guard@example.com', Table39_16 = '', Table39_17 = '', Table39_18 = '', Table39_19 = '', Table39_36 = 'FALSE', " &
                 "Table39_24 = 'TRUE', Table39_23 = '7', Table39_20 = '+60120000000', Table39_22 = '1234', Table39_25 = '+60111111111', Table39_26 = '', Table39_27 = '', Table39_28 = '', Table39_29 = ''", CStr(port))
         Dim mail As New List(Of String), modem As New List(Of String)
-        Dim smtp As Process = Start("/usr/bin/python3", "-u -m smtpd -n -c DebuggingServer 127.0.0.1:" & port, mail)
-        Dim gsm As Process = Start(Path.Combine(AppHost.Root, "stubs/modem/modem.sh"), """" & Environment.CurrentDirectory & """ 7", modem)
+        Dim smtp As Process = AppHost.Start("/usr/bin/python3", "-u -m smtpd -n -c DebuggingServer 127.0.0.1:" & port, mail)
+        Dim gsm As Process = AppHost.Start(Path.Combine(AppHost.Root, "stubs/modem/modem.sh"), """" & Environment.CurrentDirectory & """ 7", modem)
         Try
             Assert.True(AppHost.WaitUntil(Function() File.Exists("COM7")))
             AppHost.SendEvent(IP, MAC, 555, "69", Now.AddSeconds(-10))

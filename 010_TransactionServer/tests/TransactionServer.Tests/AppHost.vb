@@ -146,6 +146,11 @@ Public Class AppHost
         Return Finish(Begin(a), answers)
     End Function
 
+    ''' <summary>Clicks target and answers the message boxes that follow; returns their texts.</summary>
+    Public Function Press(ByVal target As Control, ByVal ParamArray answers() As String) As List(Of String)
+        Return Run(Sub() Click(target), answers)
+    End Function
+
     ''' <summary>Waits for the next message box, answers it with button and returns its text.</summary>
     Public Function Answer(Optional ByVal button As String = "OK") As String
         Dim deadline As Date = Now.AddSeconds(90)
@@ -287,26 +292,43 @@ Public Class AppHost
         End Using
     End Function
 
+    ''' <summary>Runs a program to its end and returns what it printed.</summary>
+    Public Shared Function Output(ByVal file As String, ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Output = p.StandardOutput.ReadToEnd().Trim()
+        p.WaitForExit()
+    End Function
+
     ''' <summary>Runs stubs/controller with args and returns its output.</summary>
     Public Shared Function Controller(ByVal args As String) As String
-        Dim p As Process = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim output As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Return output
+        Return Output("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ " & args)
+    End Function
+
+    ''' <summary>Starts a program; the lines it prints arrive in lines when given.</summary>
+    Public Shared Function Start(ByVal file As String, ByVal args As String, Optional ByVal lines As List(Of String) = Nothing) As Process
+        Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = lines IsNot Nothing})
+        If lines IsNot Nothing Then
+            AddHandler p.OutputDataReceived, Sub(s, e)
+                                                 If e.Data IsNot Nothing Then SyncLock lines : lines.Add(e.Data) : End SyncLock
+                                             End Sub
+            p.BeginOutputReadLine()
+        End If
+        Return p
     End Function
 
     ''' <summary>Starts stubs/controller listening on ip:2003; its printed lines arrive in lines.</summary>
     Public Shared Function ListenController(ByVal ip As String, ByVal lines As List(Of String), Optional ByVal cards As String = Nothing) As Process
-        Dim p As Process = Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ listen --ip " & ip & If(cards Is Nothing, "", " --cards """ & cards & """")) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        AddHandler p.OutputDataReceived, Sub(s, e)
-                                             If e.Data IsNot Nothing Then SyncLock lines : lines.Add(e.Data) : End SyncLock
-                                         End Sub
-        p.BeginOutputReadLine()
-        Dim deadline As Date = Now.AddSeconds(10)
-        While Not lines.Exists(Function(l) l.StartsWith("LISTENING")) AndAlso Now < deadline
-            Thread.Sleep(50)
-        End While
+        Dim p As Process = Start("python3", """" & Path.Combine(Root, "stubs/controller/controller.py") & """ listen --ip " & ip & If(cards Is Nothing, "", " --cards """ & cards & """"), lines)
+        WaitUntil(Function() lines.Exists(Function(l) l.StartsWith("LISTENING")), 10)
         Return p
+    End Function
+
+    ''' <summary>A TCP port on loopback that nothing listens on.</summary>
+    Public Shared Function FreePort() As Integer
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        FreePort = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
     End Function
 
     ''' <summary>Stops a process that a test started and waits until it has ended.</summary>

@@ -16,12 +16,6 @@ Public Class ExitTests
         app.Prepare()
     End Sub
 
-    Private Shared Function Run(ByVal file As String, ByVal args As String) As String
-        Dim p As Process = Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Run = p.StandardOutput.ReadToEnd().Trim()
-        p.WaitForExit()
-    End Function
-
     ' T16: the logout dialog keeps the program running on a missing or wrong login and ends it on a
     ' Systemuser's; the Exit menu item of the program started on its own restarts it.
     <Fact>
@@ -50,16 +44,16 @@ Public Class ExitTests
         Next
         Dim program As Process = Process.Start(New ProcessStartInfo("mono", "TransactionServer.exe") With {.UseShellExecute = False})
         Try
-            Dim window As String = Run("timeout", "60 xdotool search --sync --name ""^" & form.Text & "$""").Split(CChar(vbLf))(0)
+            Dim window As String = AppHost.Output("timeout", "60 xdotool search --sync --name ""^" & form.Text & "$""").Split(CChar(vbLf))(0)
             Threading.Thread.Sleep(3000)
-            Run("xdotool", "windowfocus --sync " & window)
-            Run("xdotool", "key alt+s")
+            AppHost.Output("xdotool", "windowfocus --sync " & window)
+            AppHost.Output("xdotool", "key alt+s")
             Threading.Thread.Sleep(1000)
-            Run("xdotool", "key e")
+            AppHost.Output("xdotool", "key e")
             Assert.True(program.WaitForExit(20000))
             Dim restarted As String = ""
             Assert.True(AppHost.WaitUntil(Function()
-                                              restarted = Run("pgrep", "-f ""mono.*TransactionServer\.exe""")
+                                              restarted = AppHost.Output("pgrep", "-f ""mono.*TransactionServer\.exe""")
                                               Return restarted <> ""
                                           End Function))
             Assert.NotEqual(CStr(program.Id), restarted)

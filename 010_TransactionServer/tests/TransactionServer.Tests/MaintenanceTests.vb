@@ -24,11 +24,6 @@ Public Class MaintenanceTests
         app.Finish(shown)
     End Sub
 
-    ''' <summary>Clicks target and answers the message boxes that follow; returns their texts.</summary>
-    Private Function Press(ByVal target As Control, ByVal ParamArray answers() As String) As List(Of String)
-        Return app.Run(Sub() AppHost.Click(target), answers)
-    End Function
-
     Private Function Count(ByVal query As String) As Integer
         Try
             Return CInt(app.Sql(query))
@@ -56,12 +51,12 @@ Public Class MaintenanceTests
         File.Delete(bak)
         app.Sql("INSERT INTO CardDB(CardNo, NAME) VALUES ('0000000901', 'Kept')")
         app.Ui(Sub() form.txtLocation.Text = folder)
-        Assert.Equal({"Are you sure to backup the database now ? "}, Press(form.btnBackupNow, "Yes"))
+        Assert.Equal({"Are you sure to backup the database now ? "}, app.Press(form.btnBackupNow, "Yes"))
         Assert.True(AppHost.WaitUntil(Function() File.Exists(bak) AndAlso New FileInfo(bak).Length > 0))
 
         app.Sql("DELETE FROM CardDB")
         app.Ui(Sub() form.txtLocationRestore.Text = bak)
-        Assert.Equal({"Are you sure to restore the database now ? "}, Press(form.btnRestoreNow, "Yes"))
+        Assert.Equal({"Are you sure to restore the database now ? "}, app.Press(form.btnRestoreNow, "Yes"))
         Assert.True(AppHost.WaitUntil(Function() Count("SELECT COUNT(*) FROM CardDB WHERE NAME = 'Kept'") = 1, 30))
         Close()
     End Sub
@@ -70,7 +65,7 @@ Public Class MaintenanceTests
     <Fact>
     Public Sub RestoreNeedsAnExistingFile()
         app.Ui(Sub() form.txtLocationRestore.Text = Path.Combine(AppHost.Data, "missing.Bak"))
-        Assert.Equal({"Are you sure to restore the database now ? ", "File not found ! "}, Press(form.btnRestoreNow, "Yes", "OK"))
+        Assert.Equal({"Are you sure to restore the database now ? ", "File not found ! "}, app.Press(form.btnRestoreNow, "Yes", "OK"))
         Close()
     End Sub
 
@@ -82,7 +77,7 @@ Public Class MaintenanceTests
         Next
         app.Sql("DELETE FROM tblAuditTrial")
         Dim before As Integer = CInt(app.Sql("SELECT size FROM sys.database_files WHERE type_desc = 'LOG'"))
-        Assert.Equal({"Are you sure to process DB log maintenance now ? "}, Press(form.btnReduceLog, "Yes"))
+        Assert.Equal({"Are you sure to process DB log maintenance now ? "}, app.Press(form.btnReduceLog, "Yes"))
         Assert.True(CInt(app.Sql("SELECT size FROM sys.database_files WHERE type_desc = 'LOG'")) < before)
         Close()
     End Sub
@@ -132,11 +127,8 @@ Public Class MaintenanceTests
     ' T13: FTP Test Connection reports whether the FTP server answers.
     <Fact>
     Public Sub FtpTestConnection()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
-        Dim ftp As Process = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -d " & AppHost.Data) With {.UseShellExecute = False})
+        Dim port As Integer = AppHost.FreePort()
+        Dim ftp As Process = AppHost.Start("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -d " & AppHost.Data)
         Try
             Threading.Thread.Sleep(1000)
             app.Ui(Sub()
@@ -144,11 +136,11 @@ Public Class MaintenanceTests
                        form.txtFTPLoginID.Text = "anonymous"
                        form.txtFTPLoginPass.Text = "guest@example.com"
                    End Sub)
-            Assert.Equal({"FTP Server connect success !"}, Press(form.btnTestRemoteServer))
+            Assert.Equal({"FTP Server connect success !"}, app.Press(form.btnTestRemoteServer))
         Finally
             AppHost.Stop(ftp)
         End Try
-        Assert.Equal({"FTP Server doesn't exist or communicate fail !"}, Press(form.btnTestRemoteServer))
+        Assert.Equal({"FTP Server doesn't exist or communicate fail !"}, app.Press(form.btnTestRemoteServer))
         Close()
     End Sub
 
@@ -162,10 +154,10 @@ Public Class MaintenanceTests
                        form.cboHour.Text = "04"
                        form.txtFtpServer.Text = "ftp://127.0.0.1/saved/"
                    End Sub)
-            Assert.Equal({"You didn't select any days under Schedule Backup !"}, Press(form.Button5))
+            Assert.Equal({"You didn't select any days under Schedule Backup !"}, app.Press(form.Button5))
             Assert.True(app.Ui(Function() form.Visible))
             app.Ui(Sub() form.chkMonday.Checked = True)
-            Press(form.Button5)
+            app.Press(form.Button5)
             app.Finish(shown)
             Assert.Equal({"WEEKLY", "04", "True", "False", "ftp://127.0.0.1/saved/"},
                          {app.Settings.BackupType, app.Settings.BackupHour, app.Settings.BackupMonday, app.Settings.BackupTuesday, app.Settings.BackupFTPServer})

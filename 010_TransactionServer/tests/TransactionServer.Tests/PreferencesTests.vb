@@ -22,16 +22,12 @@ Public Class PreferencesTests
         app.Finish(shown)
     End Sub
 
-    Private Function Press(ByVal target As Control, ByVal ParamArray answers() As String) As List(Of String)
-        Return app.Run(Sub() AppHost.Click(target), answers)
-    End Function
-
     ' T14: Save refuses an empty server name, then stores the settings and the Table39 row.
     <Fact>
     Public Sub SaveStoresSettingsAndTable39()
         Try
             app.Ui(Sub() prefs.cboInstances.Text = "")
-            Assert.Equal({"Please enter the Door Access DB Server Name ! "}, Press(prefs.btnSave))
+            Assert.Equal({"Please enter the Door Access DB Server Name ! "}, app.Press(prefs.btnSave))
             app.Ui(Sub()
                        prefs.cboInstances.Text = ".\SQLEXPRESS"
                        prefs.txtLoginID2.Text = "sa"
@@ -47,7 +43,7 @@ Public Class PreferencesTests
                        prefs.txtPathTALog.Text = Path.Combine(AppHost.Data, "ta")
                        prefs.txtDateTimeSync.Value = 7
                    End Sub)
-            Assert.Empty(Press(prefs.btnSave))
+            Assert.Empty(app.Press(prefs.btnSave))
             app.Finish(shown)
             Assert.Equal({"server=.\SQLEXPRESS;uid=sa;pwd=" & AppHost.Password & ";database=DataDB", "server=.\SQLEXPRESS;uid=sa;pwd=" & AppHost.Password & ";database=VisDB", Path.Combine(AppHost.Data, "ta"), "7"},
                          {app.Settings.ConnStr, app.Settings.FVMSConnStr, app.Settings.TALogLocation, app.Settings.ChkSendDateTime})
@@ -70,14 +66,14 @@ Public Class PreferencesTests
                    prefs.txtFVMSLoginID.Text = "sa"
                    prefs.txtFVMSLoginPass.Text = AppHost.Password
                End Sub)
-        Assert.Equal({"Connect Successfull ! "}, Press(prefs.Button1))
-        Assert.Equal({"Connect Successfull ! "}, Press(prefs.btnTestFVMS))
+        Assert.Equal({"Connect Successfull ! "}, app.Press(prefs.Button1))
+        Assert.Equal({"Connect Successfull ! "}, app.Press(prefs.btnTestFVMS))
         app.Ui(Sub()
                    prefs.txtLoginPass2.Text = "wrong"
                    prefs.txtFVMSLoginPass.Text = "wrong"
                End Sub)
-        Assert.Equal({"Connection fail ! Make sure you enter the correct setting ! "}, Press(prefs.Button1))
-        Assert.Equal({"Connection fail ! Make sure you enter the correct setting ! "}, Press(prefs.btnTestFVMS))
+        Assert.Equal({"Connection fail ! Make sure you enter the correct setting ! "}, app.Press(prefs.Button1))
+        Assert.Equal({"Connection fail ! Make sure you enter the correct setting ! "}, app.Press(prefs.btnTestFVMS))
         Close()
     End Sub
 
@@ -85,11 +81,7 @@ Public Class PreferencesTests
     <Fact>
     Public Sub SmsTestGoesThroughTheModem()
         Dim modem As New List(Of String)
-        Dim gsm As Process = Process.Start(New ProcessStartInfo(Path.Combine(AppHost.Root, "stubs/modem/modem.sh"), """" & Environment.CurrentDirectory & """ 8") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        AddHandler gsm.OutputDataReceived, Sub(s, e)
-                                               If e.Data IsNot Nothing Then SyncLock modem : modem.Add(e.Data) : End SyncLock
-                                           End Sub
-        gsm.BeginOutputReadLine()
+        Dim gsm As Process = AppHost.Start(Path.Combine(AppHost.Root, "stubs/modem/modem.sh"), """" & Environment.CurrentDirectory & """ 8", modem)
         Try
             Assert.True(AppHost.WaitUntil(Function() File.Exists("COM8")))
             app.Ui(Sub()
@@ -98,7 +90,7 @@ Public Class PreferencesTests
                        prefs.txtSMSServiceCenter.Text = "+60120000000"
                        prefs.txtPhone1.Text = "+60133333333"
                    End Sub)
-            Assert.Equal({"Message Sent ! "}, Press(prefs.Button5))
+            Assert.Equal({"Message Sent ! "}, app.Press(prefs.Button5))
             Assert.True(AppHost.WaitUntil(Function() String.Join(vbLf, modem).Contains("SMS send from DAS System !")))
             Dim sms As String = String.Join(vbLf, modem)
             Assert.Contains("AT+CPIN=""4321""", sms)
@@ -127,7 +119,7 @@ Public Class PreferencesTests
                    prefs.StartDate.Value = day
                    prefs.EndDate.Value = day
                End Sub)
-        Assert.Equal({"2 record successfull exported to text file." & vbCr & folder & "\" & Now.ToString("yyyyMMdd") & ".txt"}, Press(prefs.btnExport))
+        Assert.Equal({"2 record successfull exported to text file." & vbCr & folder & "\" & Now.ToString("yyyyMMdd") & ".txt"}, app.Press(prefs.btnExport))
         Assert.Equal({"2,I," & day.ToString("yyyy/MM/dd") & ",08:00:00,0000000321,S321", "2,O," & day.ToString("yyyy/MM/dd") & ",17:00:00,0000000321,S321"}, IO.File.ReadAllLines(file))
         Close()
     End Sub

@@ -30,10 +30,6 @@ Public Class TimerTests
         End Using
     End Function
 
-    Private Shared Function Start(ByVal file As String, ByVal args As String) As Process
-        Return Process.Start(New ProcessStartInfo(file, args) With {.UseShellExecute = False})
-    End Function
-
     ' T9: today's route process rows are made from the route; a checkpoint tapped in its window is a
     ' valid entry, one missed past its grace period is absent, with the tour's alarm rows.
     <Fact>
@@ -99,13 +95,10 @@ Public Class TimerTests
     ' T11: the scheduled backup writes the day's .Bak file and uploads it to the FTP server.
     <Fact>
     Public Sub ScheduledBackupIsWrittenAndUploaded()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        Dim port As Integer = AppHost.FreePort()
         Dim ftpRoot As String = Path.Combine(AppHost.Data, "ftp")
         Directory.CreateDirectory(ftpRoot)
-        Dim ftp As Process = Start("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -w -d " & ftpRoot)
+        Dim ftp As Process = AppHost.Start("/usr/bin/python3", "-m pyftpdlib -i 127.0.0.1 -p " & port & " -w -d " & ftpRoot)
         Dim name As String = "DataDB_full_" & Now.ToString("yyyyMMdd") & ".Bak"
         Dim bak As String = Path.Combine(app.Settings.BackupLocation, name)
         Dim uploaded As String = Path.Combine(ftpRoot, "backups", name)

@@ -17,10 +17,6 @@ Public Class ToolTests
         app.Prepare()
     End Sub
 
-    Private Function Press(ByVal target As Control, ByVal ParamArray answers() As String) As List(Of String)
-        Return app.Run(Sub() AppHost.Click(target), answers)
-    End Function
-
     ''' <summary>The texts of the workbook's shared strings, read straight from the .xlsx package.</summary>
     Private Shared Function WorkbookTexts(ByVal file As String) As String
         Using zip As ZipArchive = ZipFile.OpenRead(file)
@@ -85,7 +81,7 @@ Public Class ToolTests
                    load(import.DataGridView_ImportData, {({"123", "Anna Lim", "S1", "Finance", "5", "Acme", "880101", "Remark", "anna@example.com", "True", "2", "1234"}),
                                                          ({"124", "Bob Tan", "S2", "Finance", "3", "Acme", "", "", "", "no", "1", ""})})
                End Sub)
-        Assert.Equal({"Total 2 records has been imported successfully.!"}, Press(import.btnImportData))
+        Assert.Equal({"Total 2 records has been imported successfully.!"}, app.Press(import.btnImportData))
         Dim finance As Object = app.Sql("SELECT DepartmenID FROM Departmenttbl WHERE DepartmentDescription = 'Finance'")
         Dim anna As DataRow = app.Rows("SELECT * FROM CardDB WHERE CardNo = '0000000123'").Rows(0)
         Assert.Equal({"Anna Lim", "S1", "05", "Acme", "anna@example.com", "1", "02", "1234", finance.ToString()},
@@ -96,7 +92,7 @@ Public Class ToolTests
                    import.TabControl1.SelectedIndex = 1
                    load(import.DataGridView_ImportDataDepartment, {({"7", "HR", "Human Resources"}), ({"8", "FIN", "Finance"})})
                End Sub)
-        Assert.Equal({"Total 2 records has been imported successfully.!"}, Press(import.btnImportData))
+        Assert.Equal({"Total 2 records has been imported successfully.!"}, app.Press(import.btnImportData))
         Assert.Equal({"Finance|Finance", "HR|Human Resources"}, app.Rows("SELECT DepartmentCode, DepartmentDescription FROM Departmenttbl ORDER BY DepartmentCode").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & "|" & r(1)).ToArray())
         app.Ui(Sub() import.Close())
         app.Finish(shown)
@@ -124,7 +120,7 @@ Public Class ToolTests
                    visitors.txtFrom.Text = "5"
                    visitors.txtTo.Text = "7"
                End Sub)
-        Assert.Equal({"Done"}, Press(visitors.Button1))
+        Assert.Equal({"Done"}, app.Press(visitors.Button1))
         Assert.Equal({"0000000005|Name test 5", "0000000006|Name test 6", "0000000007|Name test 7"}, app.Rows("SELECT CardNo, Name FROM VisitorDetails ORDER BY CardNo").Rows.Cast(Of DataRow)().Select(Function(r) r(0) & "|" & r(1)).ToArray())
         app.Ui(Sub() visitors.Close())
         app.Finish(shown)
@@ -146,7 +142,7 @@ Public Class ToolTests
             Dim shown As IAsyncResult = app.Begin(Sub() app.Form.CardAuditToolStripMenuItem.PerformClick())
             Dim audit As DBCardAudit = app.WaitFor(Of DBCardAudit)()
             Assert.Equal("Audit Door", app.Ui(Function() audit.cboController.Text))
-            Assert.Empty(Press(audit.Button1))
+            Assert.Empty(app.Press(audit.Button1))
             Assert.Equal({"0000000123|01|3|3|False", "0000000124|02|4|9|True", "0000000125|02|4|Fail Upload|True"},
                          app.Ui(Function() audit.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", AppHost.Texts(i)) & "|" & (i.ForeColor = Color.Red)).OrderBy(Function(t) t).ToArray()))
             ' lblNormal stands beside "Card Abnormal :", lblAbnormal beside "Card Ok :".
@@ -165,7 +161,7 @@ Public Class ToolTests
         Dim shown As IAsyncResult = app.Begin(Sub() app.Form.BackupToolStripMenuItem.PerformClick())
         Dim backup As FrmBackup = app.WaitFor(Of FrmBackup)()
         Assert.Equal({".\SQLEXPRESS", "sa"}, app.Ui(Function() {backup.txtInstance2.Text, backup.txtLoginID2.Text}))
-        Assert.Equal({"Connect Successfull ! "}, Press(backup.Button5))
+        Assert.Equal({"Connect Successfull ! "}, app.Press(backup.Button5))
         app.Ui(Sub() backup.txtLocation.Text = folder)
         Dim clicked As IAsyncResult = app.Begin(Sub() backup.Button2.PerformClick())
         Assert.Equal("Backup Completed Sucessfully", app.Answer())
