@@ -261,7 +261,12 @@ Public Class AppHost
 
     ''' <summary>Runs a statement on the program's database, values as @p0, @p1 ...; returns the first value.</summary>
     Public Function Sql(ByVal query As String, ByVal ParamArray values() As Object) As Object
-        Using conn As New SqlConnection(Settings.ConnStr)
+        Return SqlOn(Settings.ConnStr, query, values)
+    End Function
+
+    ''' <summary>Runs a statement on the database that connection names, like Sql.</summary>
+    Public Shared Function SqlOn(ByVal connection As String, ByVal query As String, ByVal ParamArray values() As Object) As Object
+        Using conn As New SqlConnection(connection)
             conn.Open()
             Dim cmd As New SqlCommand(query, conn)
             For i As Integer = 0 To values.Length - 1
@@ -273,11 +278,7 @@ Public Class AppHost
 
     ''' <summary>Brings a database that a test took offline back online.</summary>
     Public Sub SetOnline(ByVal db As String)
-        Using conn As New SqlConnection(Settings.ConnStr.Replace("database=DataDB", "database=master"))
-            conn.Open()
-            Dim cmd As New SqlCommand("ALTER DATABASE " & db & " SET ONLINE", conn)
-            cmd.ExecuteNonQuery()
-        End Using
+        SqlOn(Settings.ConnStr.Replace("database=DataDB", "database=master"), "ALTER DATABASE " & db & " SET ONLINE")
     End Sub
 
     Public Function Rows(ByVal query As String, ByVal ParamArray values() As Object) As DataTable

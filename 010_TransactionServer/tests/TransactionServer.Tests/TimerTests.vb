@@ -20,14 +20,7 @@ Public Class TimerTests
     End Sub
 
     Private Function VisDB(ByVal query As String, ByVal ParamArray values() As Object) As Object
-        Using conn As New SqlConnection(app.Settings.FVMSConnStr)
-            conn.Open()
-            Dim cmd As New SqlCommand(query, conn)
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Return cmd.ExecuteScalar()
-        End Using
+        Return AppHost.SqlOn(app.Settings.FVMSConnStr, query, values)
     End Function
 
     ' T9: today's route process rows are made from the route; a checkpoint tapped in its window is a
