@@ -10,6 +10,75 @@ Partial Public Class Preferences
         mainForm = frm
     End Sub
 
+    ''' <summary>
+    ''' Shows in each field what btnSave_Click stores from it: the settings, then the Table39 row.
+    ''' </summary>
+    Private Sub Preferences_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim connDAS As New SqlConnectionStringBuilder(My.Settings.ConnStr)
+        cboInstances.Text = connDAS.DataSource
+        txtLoginID2.Text = connDAS.UserID
+        txtLoginPass2.Text = connDAS.Password
+        Dim connFVMS As New SqlConnectionStringBuilder(My.Settings.FVMSConnStr)
+        cboInstances2.Text = connFVMS.DataSource
+        txtFVMSLoginID.Text = connFVMS.UserID
+        txtFVMSLoginPass.Text = connFVMS.Password
+
+        chkGuardTour.Checked = My.Settings.GTMode = "Yes" Or My.Settings.GTMode = "True"
+        chkFVMS.Checked = My.Settings.FVMSEnable
+        chkAutoDeleteCard.Checked = My.Settings.AutoDeleteVisitorCard
+        chkAutoStart.Checked = My.Settings.CCTVAutoStart = "True"
+        txtCCTVIP.Text = My.Settings.CCTVIP
+        txtCCTVPort.Text = My.Settings.CCTVPortNo
+        chkLogTA.Checked = My.Settings.TALogEnable
+        txtPathTALog.Text = My.Settings.TALogLocation
+        chkRestartTS.Checked = My.Settings.RestartEnable
+        cboRestartHour.Text = My.Settings.RestartHour
+        cboRestartMinute.Text = My.Settings.RestartMinute
+        txtRestartDelay.Value = My.Settings.RestartDelay
+        txtDateTimeSync.Value = My.Settings.ChkSendDateTime
+
+        ' With the database out of reach the Table39 fields keep their defaults, so that the
+        ' server can still be corrected here.
+        Dim sqlconn As New SqlConnection(My.Settings.ConnStr.ToString)
+        Try
+            sqlconn.Open()
+            Dim dr As SqlDataReader = New SqlCommand("Select * from Table39", sqlconn).ExecuteReader
+            If dr.Read Then
+                cboCCTVServer.SelectedIndex = Array.IndexOf(New String() {"M", "N", "D", "E"}, dr.Item("Table39_09").ToString)
+                txtSMTPServer.Text = dr.Item("Table39_10").ToString
+                chkSMTPAuthentication.Checked = dr.Item("Table39_11").ToString = "TRUE"
+                txtSmtpUserName.Text = dr.Item("Table39_12").ToString
+                txtSmtpPass.Text = dr.Item("Table39_13").ToString
+                chkSendEmail.Checked = dr.Item("Table39_14").ToString = "TRUE"
+                txtEmail1.Text = dr.Item("Table39_15").ToString
+                txtEmail2.Text = dr.Item("Table39_16").ToString
+                txtEmail3.Text = dr.Item("Table39_17").ToString
+                txtEmail4.Text = dr.Item("Table39_18").ToString
+                txtEmail5.Text = dr.Item("Table39_19").ToString
+                txtSMSServiceCenter.Text = dr.Item("Table39_20").ToString
+                txtSIMPhoneNo.Text = dr.Item("Table39_21").ToString
+                txtSIMPinNo.Text = dr.Item("Table39_22").ToString
+                If IsNumeric(dr.Item("Table39_23")) Then cboComPort.Value = dr.Item("Table39_23")
+                chkSendSMS.Checked = dr.Item("Table39_24").ToString = "TRUE"
+                txtPhone1.Text = dr.Item("Table39_25").ToString
+                txtPhone2.Text = dr.Item("Table39_26").ToString
+                txtPhone3.Text = dr.Item("Table39_27").ToString
+                txtPhone4.Text = dr.Item("Table39_28").ToString
+                txtPhone5.Text = dr.Item("Table39_29").ToString
+                txtSMTPPort.Text = dr.Item("Table39_31").ToString
+                chkSMTPSSL.Checked = dr.Item("Table39_36").ToString = "TRUE"
+            End If
+            dr.Close()
+        Catch ex As Exception
+        Finally
+            sqlconn.Close()
+        End Try
+    End Sub
+
+    Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
+        Me.Close()
+    End Sub
+
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         ' Checks run in field order and stop at the first empty field, focusing it. Nothing is
         ' stored until all five pass.
@@ -320,6 +389,36 @@ Partial Public Class Preferences
         Me.Cursor = Cursors.Default
     End Sub
 
+    ''' <summary>
+    ''' Sends one test mail with this form's SMTP fields to the filled-in recipients, sender and
+    ''' login as the alerts of Form1.SendEmail have them.
+    ''' </summary>
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            Dim mail As New System.Net.Mail.MailMessage
+            mail.From = New System.Net.Mail.MailAddress(txtSmtpUserName.Text)
+            For Each txtEmail As TextBox In New TextBox() {txtEmail1, txtEmail2, txtEmail3, txtEmail4, txtEmail5}
+                If Trim(txtEmail.Text) <> "" Then mail.To.Add(txtEmail.Text)
+            Next
+            mail.Subject = "Door Access System Email Notification"
+            mail.Body = "Email send from DAS System !"
+
+            Dim smtp As New System.Net.Mail.SmtpClient(txtSMTPServer.Text, CInt(Val(txtSMTPPort.Text)))
+            smtp.Credentials = New System.Net.NetworkCredential(txtSmtpUserName.Text, txtSmtpPass.Text)
+            smtp.EnableSsl = chkSMTPSSL.Checked
+            smtp.Send(mail)
+            MsgBox("Message Sent ! ")
+        Catch ex As Exception
+            MsgBox("Connection fail ! Make sure you enter the correct config setting ! ", MsgBoxStyle.Critical, "System - Test Connection")
+            TabControl1.SelectedIndex = 0
+            txtSMTPServer.Focus()
+            txtSMTPServer.SelectAll()
+        End Try
+
+        Me.Cursor = Cursors.Default
+    End Sub
+
     Private Sub txtFVMSLoginID_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFVMSLoginID.TextChanged
 
     End Sub
@@ -448,7 +547,7 @@ Partial Public Class Preferences
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
 
-        If Me.StartDate.Value > Me.EndDate.Value Then
+        If Me.StartDate.Value.Date > Me.EndDate.Value.Date Then
             MsgBox("Invalid date . Date From are greater than Date To !", MsgBoxStyle.Information, "System")
             Exit Sub
         End If
