@@ -52,12 +52,18 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Ends the program: the server stops taking events and the tray icon is removed.
+    ''' Ends the program: the server stops taking events, the tray icon is removed and the other
+    ''' forms close. The logout dialog calls this from its own message loop, which Mono's
+    ''' Application.Exit would end alone; the main window closes once its own loop runs again,
+    ''' and that ends the program.
     ''' </summary>
     Public Sub CloseApp()
         TransServerObj.Active = False
         NotifyIcon1.Visible = False
-        Application.Exit()
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            If Application.OpenForms(i) IsNot Me Then Application.OpenForms(i).Close()
+        Next
+        BeginInvoke(New MethodInvoker(AddressOf Close))
     End Sub
 
     ''' <summary>
