@@ -64,7 +64,8 @@ Public Class TimerTests
         End Try
     End Sub
 
-    ' T10 (FVMS on): the visitor's open check-in in the visitor system is checked out instead.
+    ' T10 (FVMS on): the visitor's open check-in in the visitor system is checked out instead, at
+    ' the program's clock.
     <Fact>
     Public Sub VisitorIsCheckedOutInTheVisitorSystem()
         app.Sql("INSERT INTO Table42(Table42_01) VALUES ('Patrol Door')")
@@ -74,9 +75,11 @@ Public Class TimerTests
         Dim device As Process = AppHost.ListenController(IP, lines)
         app.Settings.FVMSEnable = True
         Try
+            Dim sent As Date = Now
             AppHost.SendEvent(IP, MAC, 556, "69", Now.AddSeconds(-15))
             Assert.True(AppHost.WaitUntil(Function() lines.Contains("DELETECARD from 127.0.0.1 card=556 checksum=ok")))
             Assert.True(AppHost.WaitUntil(Function() VisDB("SELECT CheckOutDateTime FROM vis_VisitorCheckInRecord") IsNot DBNull.Value))
+            Assert.InRange(CDate(VisDB("SELECT CheckOutDateTime FROM vis_VisitorCheckInRecord")), sent.AddSeconds(-1), Now.AddSeconds(1))
             Assert.True(AppHost.WaitUntil(Function() CInt(app.Sql("SELECT COUNT(*) FROM tblTransaction4")) = 0))
             Assert.Equal("Visitor Two", app.ListRow("0000000556")(4))
         Finally
