@@ -50,17 +50,17 @@ namespace Neurotec.Biometrics
 		private static extern int NMMatchDetailsDeserializeFromStream(IntPtr hStream, out IntPtr pMatchDetails);
 
 		/// <summary>
-		/// The return type here is NemMatchDetails, not NMMatchDetails as the other Deserialize
-		/// overloads return. NStream.FromStream is called with false, and the wrapper is disposed
+		/// The return type here is NMMatchDetails, as the other Deserialize overloads return.
+		/// NStream.FromStream is called with false, and the wrapper is disposed
 		/// once the call finishes.
 		/// </summary>
-		public static NemMatchDetails Deserialize(System.IO.Stream stream)
+		public static NMMatchDetails Deserialize(System.IO.Stream stream)
 		{
 			using (NStream nStream = NStream.FromStream(stream, false))
 			{
 				IntPtr pMatchDetails;
 				NResult.Check(NMMatchDetailsDeserializeFromStream(nStream.Handle, out pMatchDetails));
-				return new NemMatchDetails(pMatchDetails, true);
+				return new NMMatchDetails(pMatchDetails, true);
 			}
 		}
 

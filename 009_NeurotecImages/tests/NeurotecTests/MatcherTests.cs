@@ -199,7 +199,7 @@ public class MatcherTests
 		}
 	}
 
-	// Match details written to bytes or to a stream read back the same; a buffer of other details or a cut one is refused.
+	// Match details written to bytes or to a stream read back the same, multi-part ones with their parts; a buffer of other details or a cut one is refused.
 	[Fact]
 	public void MatchDetailsSerializeAndDeserialize()
 	{
@@ -236,6 +236,20 @@ public class MatcherTests
 				Assert.Equal(score, copy.Faces[0].Score);
 			}
 			Assert.Throws<FormatException>(() => NlsmMatchDetails.Deserialize(new MemoryStream(stream.ToArray(), 0, (int)stream.Length - 1)));
+		}
+		using (NMatcher matcher = new NMatcher())
+		using (MemoryStream stream = new MemoryStream())
+		{
+			NMMatchDetails details;
+			int score = matcher.Verify(All(Person, true), All(Person, false), out details);
+			int fingersScore = details.FingersMatchDetails.Score;
+			using (details) details.Serialize(stream);
+			stream.Position = 0;
+			using (NMMatchDetails copy = NMMatchDetails.Deserialize(stream))
+			{
+				Assert.Equal(score, copy.Score);
+				Assert.Equal(fingersScore, copy.FingersMatchDetails.Score);
+			}
 		}
 		Assert.Throws<FormatException>(() => NfmMatchDetails.Deserialize(bytes));
 		Assert.Throws<FormatException>(() => NfsmMatchDetails.Deserialize(bytes.Take(bytes.Length - 1).ToArray()));
