@@ -841,17 +841,13 @@ namespace Neurotec.Biometrics
         [DllImport("NMatcher.dll")]
         private static extern int NesmMatchDetailsSerializeToStream(IntPtr pMatchDetails, IntPtr hStream);
 
-        /// <summary>
-        /// This returns an NemMatchDetails built from a pointer the Nesm stream deserializer
-        /// produced.
-        /// </summary>
-        public static NemMatchDetails Deserialize(System.IO.Stream stream)
+        public static NesmMatchDetails Deserialize(System.IO.Stream stream)
         {
             using (NStream nStream = NStream.FromStream(stream, false))
             {
                 IntPtr pMatchDetails;
                 NResult.Check(NesmMatchDetailsDeserializeFromStream(nStream.Handle, out pMatchDetails));
-                return new NemMatchDetails(pMatchDetails, true);
+                return new NesmMatchDetails(pMatchDetails, true);
             }
         }
         #endregion

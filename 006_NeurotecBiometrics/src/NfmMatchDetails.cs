@@ -40,13 +40,13 @@ namespace Neurotec.Biometrics
 		[DllImport("NMatcher.dll", EntryPoint = "NfmMatchDetailsDeserializeFromStream")]
 		private static extern int NfmMatchDetailsDeserializeFromStream(IntPtr hStream, out IntPtr pMatchDetails);
 
-		public static NemMatchDetails Deserialize(Stream stream)
+		public static NfmMatchDetails Deserialize(Stream stream)
 		{
 			using (NStream nStream = NStream.FromStream(stream, false))
 			{
 				IntPtr pMatchDetails;
 				NResult.Check(NfmMatchDetailsDeserializeFromStream(nStream.Handle, out pMatchDetails));
-				return new NemMatchDetails(pMatchDetails, true);
+				return new NfmMatchDetails(pMatchDetails, true);
 			}
 		}
 

@@ -39,13 +39,13 @@ namespace Neurotec.Biometrics
 		[DllImport("NMatcher.dll", EntryPoint = "NfsmMatchDetailsDeserializeFromStream")]
 		private static extern int NfsmMatchDetailsDeserializeFromStream(IntPtr hStream, out IntPtr pMatchDetails);
 
-		public static NemMatchDetails Deserialize(Stream stream)
+		public static NfsmMatchDetails Deserialize(Stream stream)
 		{
 			using (NStream nStream = NStream.FromStream(stream, false))
 			{
 				IntPtr pMatchDetails;
 				NResult.Check(NfsmMatchDetailsDeserializeFromStream(nStream.Handle, out pMatchDetails));
-				return new NemMatchDetails(pMatchDetails, true);
+				return new NfsmMatchDetails(pMatchDetails, true);
 			}
 		}
 
