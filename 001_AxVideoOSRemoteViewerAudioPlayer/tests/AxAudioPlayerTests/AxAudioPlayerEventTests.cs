@@ -16,7 +16,7 @@ public class AxAudioPlayerEventTests
         sink = new AxAudioPlayerActiveXImplEventMulticaster(player);
     }
 
-    // V5: the outcome of Connect reaches the host, sent by the player.
+    // The outcome of Connect reaches the host, sent by the player.
     [Fact]
     public void ConnectionAttemptOutcomeReachesTheHostFromThePlayer()
     {

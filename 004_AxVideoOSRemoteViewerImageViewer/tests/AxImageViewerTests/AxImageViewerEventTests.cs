@@ -16,7 +16,7 @@ public class AxImageViewerEventTests
         sink = new AxImageViewerEventMulticaster(viewer);
     }
 
-    // V1: the answer to Connect reaches the host, sent by the viewer.
+    // The answer to Connect reaches the host, sent by the viewer.
     [Fact]
     public void ConnectResponseReachesTheHostFromTheViewer()
     {
@@ -28,7 +28,7 @@ public class AxImageViewerEventTests
         Assert.Equal(1, granted);
     }
 
-    // V2: playback reports the previous, current and next image times in that order.
+    // Playback reports the previous, current and next image times in that order.
     [Fact]
     public void RecordedImageTimesKeepTheirOrder()
     {
@@ -38,7 +38,7 @@ public class AxImageViewerEventTests
         Assert.Equal(new[] { "1000", "2000", "3000" }, times);
     }
 
-    // V3: presets and mouse-controlled PTZ carry each value in its own field.
+    // Presets and mouse-controlled PTZ carry each value in its own field.
     [Fact]
     public void PtzEventsCarryEachValueInItsOwnField()
     {
@@ -52,7 +52,7 @@ public class AxImageViewerEventTests
         Assert.Equal(new object[] { "2 <presets/>", new short[] { 320, 240, 160, 120, 3 }, new short[] { 320, 240, 10, 20, 30, 40 } }, got);
     }
 
-    // V4: an alarm reported by the control reaches the host, sent by the viewer.
+    // An alarm reported by the control reaches the host, sent by the viewer.
     [Fact]
     public void AlarmsReachTheHostFromTheViewer()
     {
@@ -64,7 +64,7 @@ public class AxImageViewerEventTests
         Assert.Equal("<alarms><alarm id=\"7\"/></alarms>", alarms);
     }
 
-    // V4: the wheel and middle button report keys, buttons and cursor in their own fields.
+    // The wheel and middle button report keys, buttons and cursor in their own fields.
     [Fact]
     public void MouseEventsCarryEachValueInItsOwnField()
     {

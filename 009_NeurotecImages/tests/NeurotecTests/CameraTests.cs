@@ -6,7 +6,7 @@ using Xunit;
 
 public class CameraTests
 {
-	// N7: list the cameras, capture, grab frames, save one.
+	// List the cameras, capture, grab frames, save one.
 	[Fact]
 	public void ListCamerasCaptureGrabAndSaveFrames()
 	{

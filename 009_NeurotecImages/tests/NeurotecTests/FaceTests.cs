@@ -38,7 +38,7 @@ public class FaceTests
 		}
 	}
 
-	// N5: detect the face, its eyes, extract a template from them; Extract finds the same on its own.
+	// Detect the face, its eyes, extract a template from them; Extract finds the same on its own.
 	[Fact]
 	public void DetectsAFaceAndItsEyesAndExtractsATemplate()
 	{

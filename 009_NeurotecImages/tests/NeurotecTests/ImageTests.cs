@@ -40,7 +40,7 @@ public class ImageTests : IDisposable
 		return Color.FromArgb(x * 6, y * 8, 100);
 	}
 
-	// N1: load a file, convert to grayscale, flip, crop, save, read back, to and from Bitmap and HBITMAP.
+	// Load a file, convert to grayscale, flip, crop, save, read back, to and from Bitmap and HBITMAP.
 	[Fact]
 	public void LoadConvertFlipCropSaveAndReload()
 	{

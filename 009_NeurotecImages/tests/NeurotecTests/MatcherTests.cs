@@ -82,7 +82,7 @@ public class MatcherTests
 		}
 	}
 
-	// N6: one finger verified against its new capture and another; the new capture identified among four people, with
+	// One finger verified against its new capture and another; the new capture identified among four people, with
 	// the details of each candidate in turn.
 	[Fact]
 	public void FingerprintsVerifyAndIdentifyWithMatchDetails()

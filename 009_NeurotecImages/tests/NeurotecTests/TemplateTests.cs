@@ -27,7 +27,7 @@ public class TemplateTests
 		return record;
 	}
 
-	// N2: a fingerprint template with minutiae, cores, deltas and double cores; save, reload, read info.
+	// A fingerprint template with minutiae, cores, deltas and double cores; save, reload, read info.
 	[Fact]
 	public void FingerprintTemplateSavesAndReloadsWithInfo()
 	{
@@ -66,7 +66,7 @@ public class TemplateTests
 		}
 	}
 
-	// N3: face templates and a multi-part template built from finger, face and iris templates.
+	// Face templates and a multi-part template built from finger, face and iris templates.
 	[Fact]
 	public void FaceAndMultiPartTemplatesSaveAndReloadWithInfo()
 	{
@@ -109,7 +109,7 @@ public class TemplateTests
 		}
 	}
 
-	// N4: an iris template; save, reload, read info.
+	// An iris template; save, reload, read info.
 	[Fact]
 	public void IrisTemplateSavesAndReloadsWithInfo()
 	{

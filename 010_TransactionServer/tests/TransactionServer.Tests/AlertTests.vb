@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' T7: e-mail and SMS alerts for the codes whose TrCode flags are set, through an SMTP server on
+''' E-mail and SMS alerts for the codes whose TrCode flags are set, through an SMTP server on
 ''' loopback (Python's smtpd) and the modem stand-in (stubs/modem).
 ''' </summary>
 <Collection("App")>
@@ -26,7 +26,7 @@ Public Class AlertTests
         End SyncLock
     End Function
 
-    ' T7: today's C0 event sends the e-mail and the SMS that Table39 sets up; a code without flags
+    ' Today's C0 event sends the e-mail and the SMS that Table39 sets up; a code without flags
     ' sends neither.
     <Fact>
     Public Sub FlaggedCodeSendsEmailAndSms()

@@ -3,8 +3,8 @@ Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' Form1's toolbar jobs and the duties that follow an event: door and FP device status (T4),
-''' date and time to the controllers (T5), the attendance log (T6) and CCTV forwarding (T8).
+''' Form1's toolbar jobs and the duties that follow an event: door and FP device status,
+''' date and time to the controllers, the attendance log and CCTV forwarding.
 ''' </summary>
 <Collection("App")>
 Public Class DutyTests
@@ -19,7 +19,7 @@ Public Class DutyTests
         app.Sql("INSERT INTO TrCode(Code, TRANSACTIONS) VALUES ('C0', 'Valid Card Entry')")
     End Sub
 
-    ' T4: Door Status pings each controller and lists it; FP Device Status lists Table43's devices.
+    ' Door Status pings each controller and lists it; FP Device Status lists Table43's devices.
     <Fact>
     Public Sub DoorAndFingerprintDeviceStatus()
         app.Sql("INSERT INTO Table43(Table43_01, Table43_02, Table43_05) VALUES ('FP Lobby', '127.0.0.21', '1')")
@@ -31,7 +31,7 @@ Public Class DutyTests
         Assert.Equal({"", "FP Lobby", "127.0.0.21", "Online"}, app.Ui(Function() AppHost.Texts(app.Form.ListViewFP.Items(0))))
     End Sub
 
-    ' T5: the Sync button, the Update Controller Date menu item and TimerDateTime each send the
+    ' The Sync button, the Update Controller Date menu item and TimerDateTime each send the
     ' date/time packet that the controller prints.
     <Fact>
     Public Sub DateAndTimeReachTheControllers()
@@ -54,7 +54,7 @@ Public Class DutyTests
         End Try
     End Sub
 
-    ' T6: a C0 event writes an "I" line and a CI event an "O" line to the day's attendance file.
+    ' A C0 event writes an "I" line and a CI event an "O" line to the day's attendance file.
     <Fact>
     Public Sub AttendanceLogLines()
         Dim t As Date = Now.Date.AddHours(8).AddMinutes(1)
@@ -66,7 +66,7 @@ Public Class DutyTests
         Assert.Equal({"1,I," & t.ToString("yyyy/MM/dd") & ",08:01:00,0000000123,S100", "1,O," & t.ToString("yyyy/MM/dd") & ",17:01:00,0000000123,S100"}, IO.File.ReadAllLines(file))
     End Sub
 
-    ' T8: started from Preferences, CCTV gets a line for each event and for the alarm trigger test;
+    ' Started from Preferences, CCTV gets a line for each event and for the alarm trigger test;
     ' stopped, it gets no more.
     <Fact>
     Public Sub EventsAreForwardedToTheCctvReceiver()

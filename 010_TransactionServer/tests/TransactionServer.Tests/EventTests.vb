@@ -3,8 +3,8 @@ Imports TransactionServer.Module1
 
 ''' <summary>
 ''' Live controller events, sent by stubs/controller to the SDK stand-in while the program runs:
-''' receiving and storing them (T2), enable, disable, clear and reset (T3), and the database
-''' reconnect after failed inserts (T12).
+''' receiving and storing them, enable, disable, clear and reset, and the database
+''' reconnect after failed inserts.
 ''' </summary>
 <Collection("App")>
 Public Class EventTests
@@ -31,7 +31,7 @@ Public Class EventTests
         Return app.ListRow(card)
     End Function
 
-    ' T2: an event for a card in CardDB is listed with the card's name and the transaction text, and
+    ' An event for a card in CardDB is listed with the card's name and the transaction text, and
     ' stored in tblTransaction and tblTransactionLive; a repeat of the same second is skipped.
     <Fact>
     Public Sub EventIsListedAndStoredOnce()
@@ -50,7 +50,7 @@ Public Class EventTests
         Assert.Equal(1, CInt(app.Sql("SELECT COUNT(*) FROM tblTransaction WHERE CardNo = '0000000123'")))
     End Sub
 
-    ' T3: while live events are disabled nothing is stored; enabling again resumes.
+    ' While live events are disabled nothing is stored; enabling again resumes.
     <Fact>
     Public Sub DisableStopsAndEnableResumesStoring()
         app.Run(Sub() app.Form.btnDisable.PerformClick())
@@ -66,7 +66,7 @@ Public Class EventTests
         Assert.Equal("0000000201", app.Sql("SELECT CardNo FROM tblTransaction"))
     End Sub
 
-    ' T3: Clear Event List empties the list and keeps the server taking events; Reset loads and
+    ' Clear Event List empties the list and keeps the server taking events; Reset loads and
     ' registers a controller added since, whose events are then accepted.
     <Fact>
     Public Sub ClearEventListAndReset()
@@ -88,7 +88,7 @@ Public Class EventTests
         Assert.Equal("Back Door", ListRow("0000000303")(2))
     End Sub
 
-    ' T2 and T12: failed inserts go to the recovery log; after five the server goes offline, and
+    ' Failed inserts go to the recovery log; after five the server goes offline, and
     ' once the database is back the reconnect notice appears and events are stored again.
     <Fact>
     Public Sub ReconnectsAfterTheDatabaseComesBack()

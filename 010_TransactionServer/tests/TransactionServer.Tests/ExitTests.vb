@@ -4,7 +4,7 @@ Imports System.Net.Sockets
 Imports System.Reflection
 
 ''' <summary>
-''' T16: logout and exit. The logout ends the program, and the Exit menu item restarts it, so these
+''' Logout and exit. The logout ends the program, and the Exit menu item restarts it, so these
 ''' run last.
 ''' </summary>
 <Collection("Exit")>
@@ -16,7 +16,7 @@ Public Class ExitTests
         app.Prepare()
     End Sub
 
-    ' T16: the logout dialog keeps the program running on a missing or wrong login and closes it on
+    ' The logout dialog keeps the program running on a missing or wrong login and closes it on
     ' a Systemuser's; the program started on its own ends on that logout, with every setting saved
     ' as its value, and its Exit menu item restarts it.
     <Fact>

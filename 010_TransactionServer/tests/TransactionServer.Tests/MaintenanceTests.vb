@@ -4,7 +4,7 @@ Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' T13: Database Maintenance (FrmDB), opened from the Setting menu.
+''' Database Maintenance (FrmDB), opened from the Setting menu.
 ''' </summary>
 <Collection("App")>
 Public Class MaintenanceTests
@@ -32,7 +32,7 @@ Public Class MaintenanceTests
         End Try
     End Function
 
-    ' T13: the form shows the server and the database file sizes that the server reports.
+    ' The form shows the server and the database file sizes that the server reports.
     <Fact>
     Public Sub ShowsServerAndFileInformation()
         Assert.EndsWith("\SQLEXPRESS", app.Ui(Function() form.lblSqlServer.Text))
@@ -42,7 +42,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: Backup Now writes the day's .Bak file; Restore Now brings back what it held.
+    ' Backup Now writes the day's .Bak file; Restore Now brings back what it held.
     <Fact>
     Public Sub BackupNowThenRestoreNow()
         Dim folder As String = Path.Combine(AppHost.Data, "manual")
@@ -61,7 +61,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: a restore from a file that isn't there is refused with the form's message.
+    ' A restore from a file that isn't there is refused with the form's message.
     <Fact>
     Public Sub RestoreNeedsAnExistingFile()
         app.Ui(Sub() form.txtLocationRestore.Text = Path.Combine(AppHost.Data, "missing.Bak"))
@@ -69,7 +69,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: Reduce Log shrinks the database's log file.
+    ' Reduce Log shrinks the database's log file.
     <Fact>
     Public Sub ReduceLogShrinksTheLogFile()
         For i As Integer = 1 To 200
@@ -82,7 +82,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: Delete Transactions asks for a Systemuser login first; a wrong password deletes nothing,
+    ' Delete Transactions asks for a Systemuser login first; a wrong password deletes nothing,
     ' the right one deletes the rows in the date range and writes the audit row.
     <Fact>
     Public Sub DeleteTransactionsBehindThePasswordCheck()
@@ -124,7 +124,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: FTP Test Connection reports whether the FTP server answers.
+    ' FTP Test Connection reports whether the FTP server answers.
     <Fact>
     Public Sub FtpTestConnection()
         Dim port As Integer = AppHost.FreePort()
@@ -144,7 +144,7 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' T13: Save refuses a weekly schedule without a day, then stores the settings and closes.
+    ' Save refuses a weekly schedule without a day, then stores the settings and closes.
     <Fact>
     Public Sub SaveStoresTheSchedule()
         Try

@@ -2,7 +2,7 @@ Imports System.Diagnostics
 Imports System.IO
 
 ''' <summary>
-''' T14: Preferences, opened from the Setting menu.
+''' Preferences, opened from the Setting menu.
 ''' </summary>
 <Collection("App")>
 Public Class PreferencesTests
@@ -22,7 +22,7 @@ Public Class PreferencesTests
         app.Finish(shown)
     End Sub
 
-    ' T14: Save refuses an empty server name, then stores the settings and the Table39 row; the form
+    ' Save refuses an empty server name, then stores the settings and the Table39 row; the form
     ' opens again on what was saved, Cancel closes it without saving, and a Save after changing one
     ' field changes only that one.
     <Fact>
@@ -111,7 +111,7 @@ Public Class PreferencesTests
         Return app.Settings.Properties.Cast(Of Configuration.SettingsProperty)().Select(Function(p) p.Name & "=" & CStr(app.Settings(p.Name))).OrderBy(Function(v) v).ToArray()
     End Function
 
-    ' T14: the SQL and FVMS connection tests report success with the right login and failure with
+    ' The SQL and FVMS connection tests report success with the right login and failure with
     ' a wrong one.
     <Fact>
     Public Sub ConnectionTests()
@@ -132,7 +132,7 @@ Public Class PreferencesTests
         Close()
     End Sub
 
-    ' T14: the SMS test sends the test message through the modem on the chosen COM port.
+    ' The SMS test sends the test message through the modem on the chosen COM port.
     <Fact>
     Public Sub SmsTestGoesThroughTheModem()
         Dim modem As New List(Of String)
@@ -157,7 +157,7 @@ Public Class PreferencesTests
         Close()
     End Sub
 
-    ' T14: Test Sending Email sends one mail with the form's SMTP fields to the recipients filled in;
+    ' Test Sending Email sends one mail with the form's SMTP fields to the recipients filled in;
     ' with no server there, it shows the failure once.
     <Fact>
     Public Sub EmailTestSendsWithTheFormsSettings()
@@ -188,7 +188,7 @@ Public Class PreferencesTests
         Close()
     End Sub
 
-    ' T14: a one-day export, Date From later in the day than Date To, writes that day's entry and exit
+    ' A one-day export, Date From later in the day than Date To, writes that day's entry and exit
     ' events to a text file: C0 as I, the other codes as O, with the card's staff number.
     <Fact>
     Public Sub AttendanceExport()

@@ -6,7 +6,7 @@ Public Class StartTests
         Me.app = app
     End Sub
 
-    ' T1: the main window is up and online, with its tray icon and menu, and the clock runs.
+    ' The main window is up and online, with its tray icon and menu, and the clock runs.
     <Fact>
     Public Sub MainWindowTrayMenuAndClock()
         Dim first As String = app.Ui(Function() app.Form.lblSystemdate.Text)

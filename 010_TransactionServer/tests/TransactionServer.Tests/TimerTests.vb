@@ -5,8 +5,8 @@ Imports System.Net.Sockets
 Imports TransactionServer.Module1
 
 ''' <summary>
-''' The background duties that Form1's timers run: guard tour (T9), visitor card deletion (T10),
-''' scheduled backup with FTP upload, nightly data clearing and the timed server restart (T11).
+''' The background duties that Form1's timers run: guard tour, visitor card deletion,
+''' scheduled backup with FTP upload, nightly data clearing and the timed server restart.
 ''' </summary>
 <Collection("App")>
 Public Class TimerTests
@@ -23,7 +23,7 @@ Public Class TimerTests
         Return AppHost.SqlOn(app.Settings.FVMSConnStr, query, values)
     End Function
 
-    ' T9: today's route process rows are made from the route; a checkpoint tapped in its window is a
+    ' Today's route process rows are made from the route; a checkpoint tapped in its window is a
     ' valid entry, one missed past its grace period is absent, with the tour's alarm rows.
     <Fact>
     Public Sub GuardTourMarksValidEntryAndAbsence()
@@ -45,7 +45,7 @@ Public Class TimerTests
         Assert.Equal({"Tour Start", "Valid Entry", "Absent", "Tour End"}, app.Rows("SELECT Status FROM GTAlarmTransaction ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
     End Sub
 
-    ' T10 (FVMS off): a visitor card's exit at a door of the visitor group sends the delete packet
+    ' FVMS off: a visitor card's exit at a door of the visitor group sends the delete packet
     ' to the controllers, and the visitor is moved from VisitorDetails to VisitorDetailsTmp.
     <Fact>
     Public Sub VisitorCardIsDeletedAndVisitorMoved()
@@ -64,7 +64,7 @@ Public Class TimerTests
         End Try
     End Sub
 
-    ' T10 (FVMS on): the visitor's open check-in in the visitor system is checked out instead, at
+    ' FVMS on: the visitor's open check-in in the visitor system is checked out instead, at
     ' the program's clock.
     <Fact>
     Public Sub VisitorIsCheckedOutInTheVisitorSystem()
@@ -88,7 +88,7 @@ Public Class TimerTests
         End Try
     End Sub
 
-    ' T11: the scheduled backup writes the day's .Bak file and uploads it to the FTP server.
+    ' The scheduled backup writes the day's .Bak file and uploads it to the FTP server.
     <Fact>
     Public Sub ScheduledBackupIsWrittenAndUploaded()
         Dim port As Integer = AppHost.FreePort()
@@ -114,7 +114,7 @@ Public Class TimerTests
         End Try
     End Sub
 
-    ' T11: from 23:30 the nightly clearing deletes events and audit rows older than the set days;
+    ' From 23:30 the nightly clearing deletes events and audit rows older than the set days;
     ' newer rows stay.
     <Fact>
     Public Sub NightlyClearingDeletesOldRows()
@@ -137,7 +137,7 @@ Public Class TimerTests
         End Try
     End Sub
 
-    ' T11: at twenty-five (or forty-five) past the hour the transaction server is restarted and the list cleared;
+    ' At twenty-five (or forty-five) past the hour the transaction server is restarted and the list cleared;
     ' events are taken again afterwards.
     <Fact>
     Public Sub ServerRestartsAtTwentyFivePast()

@@ -5,8 +5,8 @@ Imports System.Reflection
 Imports TransactionServer.Module1
 
 ''' <summary>
-''' The program's other forms and menus: the import tool (T15), the Tester and Internal Test menus
-''' (T17), Insert Visitor DB (T18), Card Audit (T19), the Backup form (T20) and About (T21).
+''' The program's other forms and menus: the import tool, the Tester and Internal Test menus,
+''' Insert Visitor DB, Card Audit, the Backup form and About.
 ''' </summary>
 <Collection("App")>
 Public Class ToolTests
@@ -26,7 +26,7 @@ Public Class ToolTests
         End Using
     End Function
 
-    ' T15: both sample-file links write a workbook with the template's columns and sample row.
+    ' Both sample-file links write a workbook with the template's columns and sample row.
     <Fact>
     Public Sub SampleFilesAreWrittenThroughExcel()
         ' The Excel stand-in is installed: it registers itself as Excel does.
@@ -54,7 +54,7 @@ Public Class ToolTests
         app.Finish(shown)
     End Sub
 
-    ' T15: the rows loaded into the grid are imported as cards, their departments created and
+    ' The rows loaded into the grid are imported as cards, their departments created and
     ' linked; the department import adds the departments that are new.
     <Fact>
     Public Sub CardsAndDepartmentsAreImported()
@@ -98,7 +98,7 @@ Public Class ToolTests
         app.Finish(shown)
     End Sub
 
-    ' T17: the Internal Test menu's auto inserts write events, the record count shows them, and
+    ' The Internal Test menu's auto inserts write events, the record count shows them, and
     ' Clear Table Transaction deletes them after confirmation.
     <Fact>
     Public Sub TesterAndInternalTestMenus()
@@ -111,7 +111,7 @@ Public Class ToolTests
         Assert.Equal({"Total Transaction Record : 0"}, app.Run(Sub() app.Form.ShowRecordCountToolStripMenuItem.PerformClick()))
     End Sub
 
-    ' T18: Insert Visitor DB adds one test visitor per card number of the range.
+    ' Insert Visitor DB adds one test visitor per card number of the range.
     <Fact>
     Public Sub InsertVisitorDB()
         Dim shown As IAsyncResult = app.Begin(Sub() app.Form.InsertVisitorDBToolStripMenuItem.PerformClick())
@@ -126,7 +126,7 @@ Public Class ToolTests
         app.Finish(shown)
     End Sub
 
-    ' T19: Card Audit asks the door's controller for each card of the door's access levels and
+    ' Card Audit asks the door's controller for each card of the door's access levels and
     ' compares its time zone with the database's.
     <Fact>
     Public Sub CardAuditComparesTheControllersCards()
@@ -154,7 +154,7 @@ Public Class ToolTests
         End Try
     End Sub
 
-    ' T20: the Backup form backs the database up through SQL-DMO into the chosen folder.
+    ' The Backup form backs the database up through SQL-DMO into the chosen folder.
     <Fact>
     Public Sub BackupFormBacksUpThroughSqlDmo()
         Dim folder As String = Path.Combine(AppHost.Data, "dmo")
@@ -172,7 +172,7 @@ Public Class ToolTests
         app.Finish(shown)
     End Sub
 
-    ' T21: About shows the product's name and version.
+    ' About shows the product's name and version.
     <Fact>
     Public Sub AboutShowsNameAndVersion()
         app.Run(Sub() app.Form.AboutUsToolStripMenuItem.PerformClick())
