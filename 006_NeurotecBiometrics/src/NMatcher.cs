@@ -344,48 +344,48 @@ namespace Neurotec.Biometrics
 
 		public int FingersMinMatchedFingerCount
 		{
-			get { return (int)GetParameter(PartFingers, 201); }
-			set { SetParameter(PartFingers, 201, value); }
+			get { return (int)GetParameter(PartFingers, NfsMatcher.ParameterMinMatchedFingerCount); }
+			set { SetParameter(PartFingers, NfsMatcher.ParameterMinMatchedFingerCount, value); }
 		}
 
 		public int FingersMinMatchedFingerCountThreshold
 		{
-			get { return (int)GetParameter(PartFingers, 202); }
-			set { SetParameter(PartFingers, 202, value); }
+			get { return (int)GetParameter(PartFingers, NfsMatcher.ParameterMinMatchedFingerCountThreshold); }
+			set { SetParameter(PartFingers, NfsMatcher.ParameterMinMatchedFingerCountThreshold, value); }
 		}
 
 		public byte FingersNfmMaximalRotation
 		{
 			// Part 11 is given as a bare number here. The value read must be a boxed byte for this
 			// cast to succeed.
-			get { return (byte)GetParameter(11, 201); }
-			set { SetParameter(11, 201, value); }
+			get { return (byte)GetParameter(11, NFMatcher.ParameterMaximalRotation); }
+			set { SetParameter(11, NFMatcher.ParameterMaximalRotation, value); }
 		}
 
 		public NfmSpeed FingersNfmMatchingSpeed
 		{
-			get { return (NfmSpeed)(int)GetParameter(11, 220); }
-			set { SetParameter(11, 220, (int)value); }
+			get { return (NfmSpeed)(int)GetParameter(11, NFMatcher.ParameterMatchingSpeed); }
+			set { SetParameter(11, NFMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		public uint FingersNfmMode
 		{
-			get { return (uint)GetParameter(11, 1000); }
-			set { SetParameter(11, 1000, value); }
+			get { return (uint)GetParameter(11, NFMatcher.ParameterMode); }
+			set { SetParameter(11, NFMatcher.ParameterMode, value); }
 		}
 
 		public NlmSpeed FacesNlmMatchingSpeed
 		{
 			// The faces speed uses part 21 and the irises speed uses part 31. Both share parameter
 			// ID 10001.
-			get { return (NlmSpeed)(int)GetParameter(21, 10001); }
-			set { SetParameter(21, 10001, (int)value); }
+			get { return (NlmSpeed)(int)GetParameter(21, NLMatcher.ParameterMatchingSpeed); }
+			set { SetParameter(21, NLMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		public NemSpeed IrisesNemMatchingSpeed
 		{
-			get { return (NemSpeed)(int)GetParameter(31, 10001); }
-			set { SetParameter(31, 10001, (int)value); }
+			get { return (NemSpeed)(int)GetParameter(31, NEMatcher.ParameterMatchingSpeed); }
+			set { SetParameter(31, NEMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		#endregion

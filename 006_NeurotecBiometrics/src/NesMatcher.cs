@@ -353,8 +353,8 @@ namespace Neurotec.Biometrics
 		/// </summary>
 		public NemSpeed MatchingSpeed
 		{
-			get { return (NemSpeed)((int)GetParameter(1, 10001)); }
-			set { SetParameter(1, 10001, (int)value); }
+			get { return (NemSpeed)((int)GetParameter(PartNem, NEMatcher.ParameterMatchingSpeed)); }
+			set { SetParameter(PartNem, NEMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		#endregion

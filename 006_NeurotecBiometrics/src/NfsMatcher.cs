@@ -305,23 +305,23 @@ namespace Neurotec.Biometrics
 		{
 			// The getter unboxes the value as byte, so the native parameter must come back as a
 			// byte.
-			get { return (byte)GetParameter(PartNfm, 201); }
-			set { SetParameter(PartNfm, 201, value); }
+			get { return (byte)GetParameter(PartNfm, NFMatcher.ParameterMaximalRotation); }
+			set { SetParameter(PartNfm, NFMatcher.ParameterMaximalRotation, value); }
 		}
 
 		public NfmSpeed NfmMatchingSpeed
 		{
 			// The value is unboxed to int before it is converted to NfmSpeed, and the setter
 			// stores it as int to match.
-			get { return (NfmSpeed)(int)GetParameter(PartNfm, 220); }
-			set { SetParameter(PartNfm, 220, (int)value); }
+			get { return (NfmSpeed)(int)GetParameter(PartNfm, NFMatcher.ParameterMatchingSpeed); }
+			set { SetParameter(PartNfm, NFMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		public uint NfmMode
 		{
 			// The native mode value must come back as a boxed uint for this cast to succeed.
-			get { return (uint)GetParameter(PartNfm, 1000); }
-			set { SetParameter(PartNfm, 1000, value); }
+			get { return (uint)GetParameter(PartNfm, NFMatcher.ParameterMode); }
+			set { SetParameter(PartNfm, NFMatcher.ParameterMode, value); }
 		}
 		#endregion
 	}

@@ -395,8 +395,8 @@ namespace Neurotec.Biometrics
 		/// </summary>
 		public NlmSpeed MatchingSpeed
 		{
-			get { return (NlmSpeed)((int)GetParameter(1, 10001)); }
-			set { SetParameter(1, 10001, (int)value); }
+			get { return (NlmSpeed)((int)GetParameter(PartNlm, NLMatcher.ParameterMatchingSpeed)); }
+			set { SetParameter(PartNlm, NLMatcher.ParameterMatchingSpeed, (int)value); }
 		}
 
 		#endregion
