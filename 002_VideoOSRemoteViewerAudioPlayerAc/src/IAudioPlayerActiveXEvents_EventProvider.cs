@@ -19,7 +19,7 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
             // IID of the control's event interface, used to find its connection point.
             Guid iid = new Guid(new byte[] { 0xe3, 0xc1, 0xdd, 0xe7, 0x5e, 0xb6, 0x34, 0x45, 0x87, 0x99, 190, 0xa6, 0x3d, 140, 0x8f, 0x5f });
             this.m_ConnectionPointContainer.FindConnectionPoint(ref iid, out uCOMIConnectionPoint);
-            this.m_ConnectionPoint = (System.Runtime.InteropServices.UCOMIConnectionPoint) uCOMIConnectionPoint;
+            this.m_ConnectionPoint = uCOMIConnectionPoint;
             this.m_aEventSinkHelpers = new ArrayList();
         }
 
@@ -28,7 +28,7 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
             // Serializes Init, Advise and list updates across threads.
             lock (this)
             {
-                int num;
+                int cookie;
                 // Null means no sink is advised yet, either first use or after the last one was
                 // removed.
                 if (this.m_ConnectionPoint == null)
@@ -38,8 +38,8 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
                 IAudioPlayerActiveXEvents_SinkHelper helper = new IAudioPlayerActiveXEvents_SinkHelper();
                 // Each subscriber gets its own sink, advised separately; the returned cookie is
                 // the only key for Unadvise later.
-                this.m_ConnectionPoint.Advise(helper, out num);
-                helper.m_dwCookie = num;
+                this.m_ConnectionPoint.Advise(helper, out cookie);
+                helper.m_dwCookie = cookie;
                 helper.m_OnConnectionLostDelegate = value;
                 this.m_aEventSinkHelpers.Add(helper);
             }
@@ -49,14 +49,14 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
         {
             lock (this)
             {
-                int num;
+                int cookie;
                 if (this.m_ConnectionPoint == null)
                 {
                     this.Init();
                 }
                 IAudioPlayerActiveXEvents_SinkHelper helper = new IAudioPlayerActiveXEvents_SinkHelper();
-                this.m_ConnectionPoint.Advise(helper, out num);
-                helper.m_dwCookie = num;
+                this.m_ConnectionPoint.Advise(helper, out cookie);
+                helper.m_dwCookie = cookie;
                 helper.m_OnConnectionAttemptCompletedDelegate = value;
                 this.m_aEventSinkHelpers.Add(helper);
             }

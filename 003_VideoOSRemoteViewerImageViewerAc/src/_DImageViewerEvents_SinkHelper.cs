@@ -60,24 +60,24 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// Methods of this shape invoke the handler directly on the calling thread. An exception
         /// thrown by the handler propagates back to whoever raised the event.
         /// </summary>
-        public void onSetPresetResponseReceived(short a) {
+        public void onSetPresetResponseReceived(short iResult) {
             if (m_onSetPresetResponseReceivedDelegate != null) {
                 // The return here changes nothing, because no statements follow the if block.
-                m_onSetPresetResponseReceivedDelegate(a);
+                m_onSetPresetResponseReceivedDelegate(iResult);
                 return;
             }
         }
 
-        public void onPresetListReceived(short a, string b) {
+        public void onPresetListReceived(short iResult, string sPresetListAsXml) {
             if (m_onPresetListReceivedDelegate != null) {
-                m_onPresetListReceivedDelegate(a, b);
+                m_onPresetListReceivedDelegate(iResult, sPresetListAsXml);
                 return;
             }
         }
 
-        public void onLiveInformationStatePackageChanged(string a) {
+        public void onLiveInformationStatePackageChanged(string bstrLiveInformationPackage) {
             if (m_onLiveInformationStatePackageChangedDelegate != null) {
-                m_onLiveInformationStatePackageChangedDelegate(a);
+                m_onLiveInformationStatePackageChangedDelegate(bstrLiveInformationPackage);
                 return;
             }
         }
@@ -89,9 +89,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
             }
         }
 
-        public void onLiveImageDisplayed(string a) {
+        public void onLiveImageDisplayed(string bstrCurrentImageMilliseconds) {
             if (m_onLiveImageDisplayedDelegate != null) {
-                m_onLiveImageDisplayedDelegate(a);
+                m_onLiveImageDisplayedDelegate(bstrCurrentImageMilliseconds);
                 return;
             }
         }
@@ -103,9 +103,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
             }
         }
 
-        public void onRecordedImageDisplayed(string a, string b, string c) {
+        public void onRecordedImageDisplayed(string bstrPreviousImageMilliseconds, string bstrCurrentImageMilliseconds, string bstrNextImageMilliseconds) {
             if (m_onRecordedImageDisplayedDelegate != null) {
-                m_onRecordedImageDisplayedDelegate(a, b, c);
+                m_onRecordedImageDisplayedDelegate(bstrPreviousImageMilliseconds, bstrCurrentImageMilliseconds, bstrNextImageMilliseconds);
                 return;
             }
         }
@@ -114,9 +114,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// The seven short values are passed through untouched. Their meaning is defined by the
         /// raising control, not by this class.
         /// </summary>
-        public void onMiddleButtonClick(short a, short b, short c, short d, short e, short f, short g) {
+        public void onMiddleButtonClick(short bCtrlKeyDown, short bShiftKeyDown, short bLeftMouseButtonDown, short bMiddleMouseButtonDown, short bRightMouseButtonDown, short nCursorPosX, short nCursorPosY) {
             if (m_onMiddleButtonClickDelegate != null) {
-                m_onMiddleButtonClickDelegate(a, b, c, d, e, f, g);
+                m_onMiddleButtonClickDelegate(bCtrlKeyDown, bShiftKeyDown, bLeftMouseButtonDown, bMiddleMouseButtonDown, bRightMouseButtonDown, nCursorPosX, nCursorPosY);
                 return;
             }
         }
@@ -124,9 +124,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// <summary>
         /// The eight values are forwarded as received, with no range checks or conversion.
         /// </summary>
-        public void onScrollWheel(short a, short b, short c, short d, short e, short f, short g, short h) {
+        public void onScrollWheel(short nScrollValue, short bCtrlKeyDown, short bShiftKeyDown, short bLeftMouseButtonDown, short bMiddleMouseButtonDown, short bRightMouseButtonDown, short nCursorPosX, short nCursorPosY) {
             if (m_onScrollWheelDelegate != null) {
-                m_onScrollWheelDelegate(a, b, c, d, e, f, g, h);
+                m_onScrollWheelDelegate(nScrollValue, bCtrlKeyDown, bShiftKeyDown, bLeftMouseButtonDown, bMiddleMouseButtonDown, bRightMouseButtonDown, nCursorPosX, nCursorPosY);
                 return;
             }
         }
@@ -135,9 +135,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// The six shorts arrive and leave in the same order. Handlers must keep their parameter
         /// order aligned with the delegate type.
         /// </summary>
-        public void onMouseControlledPtzRectangle(short a, short b, short c, short d, short e, short f) {
+        public void onMouseControlledPtzRectangle(short nRefWidth, short nRefHeight, short nLeft, short nTop, short nRight, short nBottom) {
             if (m_onMouseControlledPtzRectangleDelegate != null) {
-                m_onMouseControlledPtzRectangleDelegate(a, b, c, d, e, f);
+                m_onMouseControlledPtzRectangleDelegate(nRefWidth, nRefHeight, nLeft, nTop, nRight, nBottom);
                 return;
             }
         }
@@ -145,9 +145,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// <summary>
         /// Same pass-through pattern with five values.
         /// </summary>
-        public void onMouseControlledPtzCenter(short a, short b, short c, short d, short e) {
+        public void onMouseControlledPtzCenter(short nRefWidth, short nRefHeight, short nCenterX, short nCenterY, short nZoom) {
             if (m_onMouseControlledPtzCenterDelegate != null) {
-                m_onMouseControlledPtzCenterDelegate(a, b, c, d, e);
+                m_onMouseControlledPtzCenterDelegate(nRefWidth, nRefHeight, nCenterX, nCenterY, nZoom);
                 return;
             }
         }
@@ -155,9 +155,9 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// <summary>
         /// The four values are forwarded as received. A zero is passed on like any other value.
         /// </summary>
-        public void onAviInfoReceived(short a, short b, short c, short d) {
+        public void onAviInfoReceived(short nFrameRate, short nWidth, short nHeight, short nDepth) {
             if (m_onAviInfoReceivedDelegate != null) {
-                m_onAviInfoReceivedDelegate(a, b, c, d);
+                m_onAviInfoReceivedDelegate(nFrameRate, nWidth, nHeight, nDepth);
                 return;
             }
         }
@@ -165,16 +165,16 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
         /// <summary>
         /// The string argument, null or empty included, reaches the handler exactly as received.
         /// </summary>
-        public void onAlarmsReceived(string a) {
+        public void onAlarmsReceived(string bstrAlarms) {
             if (m_onAlarmsReceivedDelegate != null) {
-                m_onAlarmsReceivedDelegate(a);
+                m_onAlarmsReceivedDelegate(bstrAlarms);
                 return;
             }
         }
 
-        public void onExportCompleted(short a) {
+        public void onExportCompleted(short bSuccess) {
             if (m_onExportCompletedDelegate != null) {
-                m_onExportCompletedDelegate(a);
+                m_onExportCompletedDelegate(bSuccess);
                 return;
             }
         }
@@ -186,16 +186,16 @@ namespace VideoOS.RemoteViewer.ImageViewerActiveXSmartClient {
             }
         }
 
-        public void onConnectResponseReceived(short a) {
+        public void onConnectResponseReceived(short bConnectionGranted) {
             if (m_onConnectResponseReceivedDelegate != null) {
-                m_onConnectResponseReceivedDelegate(a);
+                m_onConnectResponseReceivedDelegate(bConnectionGranted);
                 return;
             }
         }
 
-        public void onImageReceived(string a) {
+        public void onImageReceived(string bstrImageMilliseconds) {
             if (m_onImageReceivedDelegate != null) {
-                m_onImageReceivedDelegate(a);
+                m_onImageReceivedDelegate(bstrImageMilliseconds);
                 return;
             }
         }

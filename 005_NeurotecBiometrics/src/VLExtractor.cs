@@ -97,8 +97,7 @@ namespace Neurotec.Biometrics
 		{
 			// The face is converted back to the newer type because the base eye detector only
 			// accepts NleFace.
-			NleFace nleFace = ConvertFromVleFace(face);
-			return ConvertToVleEyes(base.DetectEyes(image, nleFace));
+			return ConvertToVleEyes(base.DetectEyes(image, ConvertFromVleFace(face)));
 		}
 
 		public int Extract(NGrayscaleImage image, out VleDetectionDetails detectionDetails, IntPtr buffer, int bufferSize)

@@ -401,7 +401,7 @@ namespace Neurotec.Biometrics
 		/// <summary>
 		/// Null when the native record has no nested details pointer.
 		/// </summary>
-		private IrisNemMatchDetails nfmMatchDetails;
+		private IrisNemMatchDetails nemMatchDetails;
 		#endregion
 
 		#region Private types
@@ -475,17 +475,17 @@ namespace Neurotec.Biometrics
 			// The record must be read before the nested pointer in data is checked below.
 			Update();
 			pData = (IntPtr)(pData.ToInt64() + Marshal.SizeOf(typeof(IrisMatchDetailsData)));
-			this.nfmMatchDetails = data.NemMatchDetails == IntPtr.Zero ? null : new IrisNemMatchDetails(data.NemMatchDetails, owner);		
+			this.nemMatchDetails = data.NemMatchDetails == IntPtr.Zero ? null : new IrisNemMatchDetails(data.NemMatchDetails, owner);		
 		}
 
 		internal void Dispose()
 		{
-			if (nfmMatchDetails != null)
+			if (nemMatchDetails != null)
 			{
 				// Detaching the owner first makes IsOwned false before disposal.
-				nfmMatchDetails.owner = null;
-				nfmMatchDetails.Dispose();
-				nfmMatchDetails = null;
+				nemMatchDetails.owner = null;
+				nemMatchDetails.Dispose();
+				nemMatchDetails = null;
 			}
 
 			data = null;
@@ -497,9 +497,9 @@ namespace Neurotec.Biometrics
 			// callers see the new values.
 			Marshal.PtrToStructure(pData, data);
 
-			if (nfmMatchDetails != null)
+			if (nemMatchDetails != null)
 			{
-				nfmMatchDetails.UpdateInternal();
+				nemMatchDetails.UpdateInternal();
 			}
 		}
 		#endregion
@@ -533,7 +533,7 @@ namespace Neurotec.Biometrics
 			get
 			{
 				owner.CheckInternal();
-				return nfmMatchDetails;
+				return nemMatchDetails;
 			}
 		}
 		#endregion
@@ -630,14 +630,14 @@ namespace Neurotec.Biometrics
         {
             if (buffer == null) throw new ArgumentNullException("buffer");
 
-            GCHandle bufferData = GCHandle.Alloc(buffer, GCHandleType.Pinned);
+            GCHandle bufferHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
-                return Deserialize(bufferData.AddrOfPinnedObject(), buffer.Length);
+                return Deserialize(bufferHandle.AddrOfPinnedObject(), buffer.Length);
             }
             finally
             {
-                bufferData.Free();
+                bufferHandle.Free();
             }
         }
 
@@ -818,14 +818,14 @@ namespace Neurotec.Biometrics
         {
             if (buffer == null) throw new ArgumentNullException("buffer");
 
-            GCHandle bufferData = GCHandle.Alloc(buffer, GCHandleType.Pinned);
+            GCHandle bufferHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
-                return Deserialize(bufferData.AddrOfPinnedObject(), buffer.Length);
+                return Deserialize(bufferHandle.AddrOfPinnedObject(), buffer.Length);
             }
             finally
             {
-                bufferData.Free();
+                bufferHandle.Free();
             }
         }
 

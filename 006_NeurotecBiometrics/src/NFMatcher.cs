@@ -176,19 +176,19 @@ namespace Neurotec.Biometrics
 			if (template2 == null) throw new ArgumentNullException("template2");
 			// Both arrays stay pinned for the whole native call, so the addresses handed over stay
 			// valid.
-			GCHandle pTemplate1 = GCHandle.Alloc(template1, GCHandleType.Pinned);
-			GCHandle pTemplate2 = GCHandle.Alloc(template2, GCHandleType.Pinned);
+			GCHandle template1Handle = GCHandle.Alloc(template1, GCHandleType.Pinned);
+			GCHandle template2Handle = GCHandle.Alloc(template2, GCHandleType.Pinned);
 			try
 			{
 				// An empty array is pinned and passed with size 0; the engine decides whether that
 				// is an error.
-				return Verify(pTemplate1.AddrOfPinnedObject(), template1.Length, pTemplate2.AddrOfPinnedObject(), template2.Length);
+				return Verify(template1Handle.AddrOfPinnedObject(), template1.Length, template2Handle.AddrOfPinnedObject(), template2.Length);
 			}
 			finally
 			{
 				// Runs even when Verify throws, so a failed match never leaves an array pinned.
-				pTemplate1.Free();
-				pTemplate2.Free();
+				template1Handle.Free();
+				template2Handle.Free();
 			}
 		}
 
@@ -196,16 +196,16 @@ namespace Neurotec.Biometrics
 		{
 			if (template1 == null) throw new ArgumentNullException("template1");
 			if (template2 == null) throw new ArgumentNullException("template2");
-			GCHandle pTemplate1 = GCHandle.Alloc(template1, GCHandleType.Pinned);
-			GCHandle pTemplate2 = GCHandle.Alloc(template2, GCHandleType.Pinned);
+			GCHandle template1Handle = GCHandle.Alloc(template1, GCHandleType.Pinned);
+			GCHandle template2Handle = GCHandle.Alloc(template2, GCHandleType.Pinned);
 			try
 			{
-				return Verify(pTemplate1.AddrOfPinnedObject(), template1.Length, pTemplate2.AddrOfPinnedObject(), template2.Length, out matchDetails);
+				return Verify(template1Handle.AddrOfPinnedObject(), template1.Length, template2Handle.AddrOfPinnedObject(), template2.Length, out matchDetails);
 			}
 			finally
 			{
-				pTemplate1.Free();
-				pTemplate2.Free();
+				template1Handle.Free();
+				template2Handle.Free();
 			}
 		}
 
@@ -234,28 +234,28 @@ namespace Neurotec.Biometrics
 		public void IdentifyStart(byte[] template)
 		{
 			if (template == null) throw new ArgumentNullException("template");
-			GCHandle pTemplate = GCHandle.Alloc(template, GCHandleType.Pinned);
+			GCHandle templateHandle = GCHandle.Alloc(template, GCHandleType.Pinned);
 			try
 			{
-				IdentifyStart(pTemplate.AddrOfPinnedObject(), template.Length);
+				IdentifyStart(templateHandle.AddrOfPinnedObject(), template.Length);
 			}
 			finally
 			{
-				pTemplate.Free();
+				templateHandle.Free();
 			}
 		}
 
 		public void IdentifyStart(byte[] template, out NfmMatchDetails matchDetails)
 		{
 			if (template == null) throw new ArgumentNullException("template");
-			GCHandle pTemplate = GCHandle.Alloc(template, GCHandleType.Pinned);
+			GCHandle templateHandle = GCHandle.Alloc(template, GCHandleType.Pinned);
 			try
 			{
-				IdentifyStart(pTemplate.AddrOfPinnedObject(), template.Length, out matchDetails);
+				IdentifyStart(templateHandle.AddrOfPinnedObject(), template.Length, out matchDetails);
 			}
 			finally
 			{
-				pTemplate.Free();
+				templateHandle.Free();
 			}
 		}
 
@@ -291,14 +291,14 @@ namespace Neurotec.Biometrics
 		public int IdentifyNext(byte[] template, NfmMatchDetails matchDetails)
 		{
 			if (template == null) throw new ArgumentNullException("template");
-			GCHandle pTemplate = GCHandle.Alloc(template, GCHandleType.Pinned);
+			GCHandle templateHandle = GCHandle.Alloc(template, GCHandleType.Pinned);
 			try
 			{
-				return IdentifyNext(pTemplate.AddrOfPinnedObject(), template.Length, matchDetails);
+				return IdentifyNext(templateHandle.AddrOfPinnedObject(), template.Length, matchDetails);
 			}
 			finally
 			{
-				pTemplate.Free();
+				templateHandle.Free();
 			}
 		}
 

@@ -90,16 +90,16 @@ namespace Neurotec.Biometrics
 			if (template1 == null) throw new ArgumentNullException("template1");
 			if (template2 == null) throw new ArgumentNullException("template2");
 			// Pinned until the native call returns; the finally block unpins both even on failure.
-			GCHandle pTemplate1 = GCHandle.Alloc(template1, GCHandleType.Pinned);
-			GCHandle pTemplate2 = GCHandle.Alloc(template2, GCHandleType.Pinned);
+			GCHandle template1Handle = GCHandle.Alloc(template1, GCHandleType.Pinned);
+			GCHandle template2Handle = GCHandle.Alloc(template2, GCHandleType.Pinned);
 			try
 			{
-				return Verify(pTemplate1.AddrOfPinnedObject(), template1.Length, pTemplate2.AddrOfPinnedObject(), template2.Length);
+				return Verify(template1Handle.AddrOfPinnedObject(), template1.Length, template2Handle.AddrOfPinnedObject(), template2.Length);
 			}
 			finally
 			{
-				pTemplate1.Free();
-				pTemplate2.Free();
+				template1Handle.Free();
+				template2Handle.Free();
 			}
 		}
 
@@ -116,14 +116,14 @@ namespace Neurotec.Biometrics
 		public void IdentifyStart(byte[] template)
 		{
 			if (template == null) throw new ArgumentNullException("template");
-			GCHandle pTemplate = GCHandle.Alloc(template, GCHandleType.Pinned);
+			GCHandle templateHandle = GCHandle.Alloc(template, GCHandleType.Pinned);
 			try
 			{
-				IdentifyStart(pTemplate.AddrOfPinnedObject(), template.Length);
+				IdentifyStart(templateHandle.AddrOfPinnedObject(), template.Length);
 			}
 			finally
 			{
-				pTemplate.Free();
+				templateHandle.Free();
 			}
 		}
 
@@ -140,14 +140,14 @@ namespace Neurotec.Biometrics
 		public double IdentifyNext(byte[] template)
 		{
 			if (template == null) throw new ArgumentNullException("template");
-			GCHandle pTemplate = GCHandle.Alloc(template, GCHandleType.Pinned);
+			GCHandle templateHandle = GCHandle.Alloc(template, GCHandleType.Pinned);
 			try
 			{
-				return IdentifyNext(pTemplate.AddrOfPinnedObject(), template.Length);
+				return IdentifyNext(templateHandle.AddrOfPinnedObject(), template.Length);
 			}
 			finally
 			{
-				pTemplate.Free();
+				templateHandle.Free();
 			}
 		}
 

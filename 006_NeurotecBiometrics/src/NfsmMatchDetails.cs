@@ -147,10 +147,10 @@ namespace Neurotec.Biometrics
 				this.owner = owner;
 				int count = owner.data.FingerCount;
 				items = new NfsmFingerMatchDetails[count];
-				IntPtr pPtr = owner.data.Fingers;
+				IntPtr pData = owner.data.Fingers;
 				for (int i = 0; i != count; i++)
 				{
-					items[i] = new NfsmFingerMatchDetails(ref pPtr, owner);
+					items[i] = new NfsmFingerMatchDetails(ref pData, owner);
 				}
 			}
 

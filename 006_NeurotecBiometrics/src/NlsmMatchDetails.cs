@@ -203,10 +203,10 @@ namespace Neurotec.Biometrics
 				this.owner = owner;
 				int count = owner.data.FaceCount;
 				items = new NlsmFaceMatchDetails[count];
-				IntPtr pPtr = owner.data.Faces;
+				IntPtr pData = owner.data.Faces;
 				for (int i = 0; i != count; i++)
 				{
-					items[i] = new NlsmFaceMatchDetails(ref pPtr, owner);
+					items[i] = new NlsmFaceMatchDetails(ref pData, owner);
 				}
 			}
 

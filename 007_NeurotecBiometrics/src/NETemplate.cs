@@ -42,22 +42,22 @@ namespace Neurotec.Biometrics
         private static extern int NETemplateGetRecordCountMem(IntPtr buffer, UIntPtr bufferSize, out int value);
 
         [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-        private static extern int NETemplateCreate(out IntPtr hFTemplate);
+        private static extern int NETemplateCreate(out IntPtr hTemplate);
 
 		[DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-        private static extern int NETemplateCreateFromMemory(IntPtr buffer, UIntPtr bufferSize, uint flags, [Out, MarshalAs(UnmanagedType.LPStruct)] NETemplateInfo.InfoData info, out IntPtr hFTemplate);
+        private static extern int NETemplateCreateFromMemory(IntPtr buffer, UIntPtr bufferSize, uint flags, [Out, MarshalAs(UnmanagedType.LPStruct)] NETemplateInfo.InfoData info, out IntPtr hTemplate);
 
 		[DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-        private static extern void NETemplateFree(IntPtr hFTemplate);
+        private static extern void NETemplateFree(IntPtr hTemplate);
 
         [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
         private static extern int NETemplateClone(IntPtr hTemplate, out IntPtr hClonedTemplate);
 
         [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-        private static extern int NETemplateGetSize(IntPtr hFTemplate, uint flags, out UIntPtr size);
+        private static extern int NETemplateGetSize(IntPtr hTemplate, uint flags, out UIntPtr size);
 
         [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-        private static extern int NETemplateSaveToMemory(IntPtr hFTemplate, IntPtr buffer, UIntPtr bufferSize, uint flags, out UIntPtr size);
+        private static extern int NETemplateSaveToMemory(IntPtr hTemplate, IntPtr buffer, UIntPtr bufferSize, uint flags, out UIntPtr size);
 
         private static IntPtr Create()
         {
@@ -215,12 +215,12 @@ namespace Neurotec.Biometrics
 			GCHandle bufferHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
 			try
 			{
-				UIntPtr testSize;
-				NResult.Check(NETemplatePack(recordCount, records, uRecordSizes, bufferHandle.AddrOfPinnedObject(), size, out testSize));
+				UIntPtr packedSize;
+				NResult.Check(NETemplatePack(recordCount, records, uRecordSizes, bufferHandle.AddrOfPinnedObject(), size, out packedSize));
 				// The size reported by the pack call must equal the precomputed size. If they
 				// differed, the returned array would have the wrong length for its content, so the
 				// mismatch throws instead of returning.
-				if (size != testSize)
+				if (size != packedSize)
 				{
 					throw new Exception("Packed and calculated size of NETemplate do not match");
 				}
@@ -366,8 +366,7 @@ namespace Neurotec.Biometrics
             GCHandle bufferHandle = GCHandle.Alloc(buffer, GCHandleType.Pinned);
             try
             {
-                int recordCount = Unpack(bufferHandle.AddrOfPinnedObject(), buffer.Length, out majorVersion, out minorVersion, out size, out headerSize, out records, out recordSizes);
-                return recordCount;
+                return Unpack(bufferHandle.AddrOfPinnedObject(), buffer.Length, out majorVersion, out minorVersion, out size, out headerSize, out records, out recordSizes);
             }
             finally
             {
@@ -416,8 +415,8 @@ namespace Neurotec.Biometrics
             {
 				throw new ArgumentOutOfRangeException("bufferSize", "bufferSize is less than zero");
             }
-            // An invalid buffer is reported by NResult.Check throwing an NBiometricException, not
-            // by a return value.
+            // An invalid buffer is reported by NResult.Check throwing the exception it maps the
+            // result code to, not by a return value.
             NResult.Check(NETemplateCheck(buffer, new UIntPtr((uint)bufferSize)));
         }
 
@@ -845,10 +844,10 @@ namespace Neurotec.Biometrics
 
             #region Native functions
             [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-            private static extern int NETemplateGetRecordCount(IntPtr hFTemplate, out int value);
+            private static extern int NETemplateGetRecordCount(IntPtr hTemplate, out int value);
 
             [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
-            private static extern int NETemplateGetRecord(IntPtr hFTemplate, int index, out IntPtr value);
+            private static extern int NETemplateGetRecord(IntPtr hTemplate, int index, out IntPtr value);
 
             [DllImport("NTemplate.dll", CallingConvention = CallingConvention.StdCall, CharSet = CharSet.Ansi)]
             private static extern int NETemplateGetRecordCapacity(IntPtr hTemplate, out int value);

@@ -153,7 +153,7 @@ namespace Neurotec.Biometrics
 			/// </summary>
 			public int IndexOf(NERecordInfo value)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				int count = this.items.Length;
 				for (int i = 0; i != count; i++)
 				{
@@ -169,7 +169,7 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					return this.items[index];
 				}
 			}
@@ -180,7 +180,7 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					return true;
 				}
 			}
@@ -194,26 +194,26 @@ namespace Neurotec.Biometrics
 
 				set
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					throw new NotSupportedException();
 				}
 			}
 
 			void IList.RemoveAt(int index)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				throw new NotSupportedException();
 			}
 
 			void IList.Insert(int index, object value)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				throw new NotSupportedException();
 			}
 
 			void IList.Remove(object value)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				throw new NotSupportedException();
 			}
 
@@ -223,13 +223,13 @@ namespace Neurotec.Biometrics
 			/// </summary>
 			bool IList.Contains(object value)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				return Contains((NERecordInfo)value);
 			}
 
 			void IList.Clear()
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				throw new NotSupportedException();
 			}
 
@@ -240,7 +240,7 @@ namespace Neurotec.Biometrics
 
 			int IList.Add(object value)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				throw new NotSupportedException();
 			}
 
@@ -248,7 +248,7 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					return true;
 				}
 			}
@@ -261,7 +261,7 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					return false;
 				}
 			}
@@ -270,14 +270,14 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					return items.Length;
 				}
 			}
 
 			void ICollection.CopyTo(Array array, int index)
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				this.items.CopyTo(array, index);
 			}
 
@@ -285,7 +285,7 @@ namespace Neurotec.Biometrics
 			{
 				get
 				{
-					((NDisposable)owner).Check();
+					owner.Check();
 					// The backing array is the sync root but nothing here locks on it.
 					return this.items;
 				}
@@ -297,7 +297,7 @@ namespace Neurotec.Biometrics
 
 			public IEnumerator GetEnumerator()
 			{
-				((NDisposable)owner).Check();
+				owner.Check();
 				return this.items.GetEnumerator();
 			}
 

@@ -28,12 +28,12 @@ namespace Neurotec.Biometrics
 				// of zero gives an empty list and the pointer is not read.
 				int count = owner.data.RecordCount;
 				this.items = new RecordInfo[count];
-				IntPtr tmp = owner.data.RecordInfos;
+				IntPtr data = owner.data.RecordInfos;
 				for (int i = 0; i != count; i++)
 				{
-					// The constructor advances tmp by one record each time, so the records must
+					// The constructor advances data by one record each time, so the records must
 					// sit contiguously in native memory.
-					items[i] = new RecordInfo(ref tmp, owner);
+					items[i] = new RecordInfo(ref data, owner);
 				}
 			}
 
@@ -214,13 +214,13 @@ namespace Neurotec.Biometrics
 
 			private static InfoData Create(ref IntPtr data)
 			{
-				InfoData tmp = new InfoData();
-				Marshal.PtrToStructure(data, tmp);
+				InfoData info = new InfoData();
+				Marshal.PtrToStructure(data, info);
 				// Steps past one marshaled record; for example, with a record size of 8 bytes, the
 				// second record is read at RecordInfos + 8. A change to NFRecordInfo.InfoData
 				// changes this stride.
 				data = (IntPtr)(data.ToInt64() + Marshal.SizeOf(typeof(InfoData)));
-				return tmp;
+				return info;
 			}
 
 			public RecordInfo(ref IntPtr data, NFTemplateInfo owner) : base(Create(ref data), false)

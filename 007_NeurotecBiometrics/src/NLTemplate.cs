@@ -41,10 +41,10 @@ namespace Neurotec.Biometrics
 			#region External delegates
 
 			[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-			private static extern int NLTemplateGetRecordCount(IntPtr hFTemplate, out int value);
+			private static extern int NLTemplateGetRecordCount(IntPtr hTemplate, out int value);
 
 			[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-			private static extern int NLTemplateGetRecord(IntPtr hFTemplate, int index, out IntPtr value);
+			private static extern int NLTemplateGetRecord(IntPtr hTemplate, int index, out IntPtr value);
 
 			[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
 			private static extern int NLTemplateGetRecordCapacity(IntPtr hTemplate, out int value);
@@ -90,11 +90,11 @@ namespace Neurotec.Biometrics
 				NResult.Check(NLTemplateGetRecordCount(owner.Handle, out length));
 				for (int i = 0; i != length; i++)
 				{
-					IntPtr precord;
-					NResult.Check(NLTemplateGetRecord(owner.Handle, i, out precord));
+					IntPtr hRecord;
+					NResult.Check(NLTemplateGetRecord(owner.Handle, i, out hRecord));
 					// Calls the private IntPtr overload, which appends directly to InnerList and
 					// bypasses the CollectionBase hooks, so no native call is repeated.
-					Add(precord);
+					Add(hRecord);
 				}
 			}
 
@@ -361,23 +361,23 @@ namespace Neurotec.Biometrics
 		private static extern Int32 NLTemplateGetRecordCountMem(IntPtr buffer, UIntPtr bufferSize, out int value);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-		private static extern Int32 NLTemplateCreate(out IntPtr hFTemplate);
+		private static extern Int32 NLTemplateCreate(out IntPtr hTemplate);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
 		private static extern Int32 NLTemplateCreateFromMemory(IntPtr buffer, UIntPtr bufferSize, UInt32 flags,
-			[Out, MarshalAs(UnmanagedType.LPStruct)]NLTemplateInfo.InfoData info, out IntPtr hFTemplate);
+			[Out, MarshalAs(UnmanagedType.LPStruct)]NLTemplateInfo.InfoData info, out IntPtr hTemplate);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-		private static extern void NLTemplateFree(IntPtr hFTemplate);
+		private static extern void NLTemplateFree(IntPtr hTemplate);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
 		private static extern Int32 NLTemplateClone(IntPtr hTemplate, out IntPtr hClonedTemplate);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-		private static extern Int32 NLTemplateGetSize(IntPtr hFTemplate, UInt32 flags, out UIntPtr size);
+		private static extern Int32 NLTemplateGetSize(IntPtr hTemplate, UInt32 flags, out UIntPtr size);
 
 		[System.Runtime.InteropServices.DllImport("NTemplate.dll", CallingConvention = System.Runtime.InteropServices.CallingConvention.Winapi)]
-		private static extern Int32 NLTemplateSaveToMemory(IntPtr hFTemplate, IntPtr buffer, UIntPtr bufferSize, UInt32 flags, out UIntPtr size);
+		private static extern Int32 NLTemplateSaveToMemory(IntPtr hTemplate, IntPtr buffer, UIntPtr bufferSize, UInt32 flags, out UIntPtr size);
 
 		#endregion // External delegates
 
@@ -497,7 +497,7 @@ namespace Neurotec.Biometrics
 			try
 			{
 				UIntPtr packedSize;
-				NResult.Check(NLTemplatePack(length, records, arRecordSizes, h.AddrOfPinnedObject(), (UIntPtr)size, out packedSize));
+				NResult.Check(NLTemplatePack(length, records, arRecordSizes, h.AddrOfPinnedObject(), size, out packedSize));
 				if (size != packedSize) throw new Exception("Packed and calculated size of NLTemplate do not match");
 			}
 			finally

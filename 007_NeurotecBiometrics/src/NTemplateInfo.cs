@@ -132,9 +132,9 @@ namespace Neurotec.Biometrics
 
 			private static InfoData Create(IntPtr data)
 			{
-				var tmp = new InfoData();
-				Marshal.PtrToStructure(data, tmp);
-				return tmp;
+				var info = new InfoData();
+				Marshal.PtrToStructure(data, info);
+				return info;
 			}
 
 			public FingersTemplateInfo(IntPtr data, NTemplateInfo owner) : base(Create(data), false)
@@ -155,9 +155,9 @@ namespace Neurotec.Biometrics
 
 			private static InfoData Create(IntPtr data)
 			{
-				var tmp = new InfoData();
-				Marshal.PtrToStructure(data, tmp);
-				return tmp;
+				var info = new InfoData();
+				Marshal.PtrToStructure(data, info);
+				return info;
 			}
 
 			public FacesTemplateInfo(IntPtr data, NTemplateInfo owner) : base(Create(data), false)
@@ -174,9 +174,9 @@ namespace Neurotec.Biometrics
 
 			private static InfoData Create(IntPtr data)
 			{
-				var tmp = new InfoData();
-				Marshal.PtrToStructure(data, tmp);
-				return tmp;
+				var info = new InfoData();
+				Marshal.PtrToStructure(data, info);
+				return info;
 			}
 
 			public IrisesTemplateInfo(IntPtr data, NTemplateInfo owner) : base(Create(data), false)
