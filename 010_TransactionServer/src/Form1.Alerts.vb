@@ -92,7 +92,7 @@ Partial Public Class Form1
     Public Sub SendSMS(ByVal TrCode As String, ByVal TagName As String, ByVal CardNo As String, ByVal EventDesc As String, ByVal TrDate As String, ByVal TrTime As String)
         Dim blnSendSMS As String
         Dim Conn As New SqlConnection(My.Settings.ConnStr.ToString)
-        Dim comNo, password, ServiceCenter, MobileNo1, MobileNo2, MobileNo3, MobileNo4, MobileNo5, Content As String
+        Dim comNo, ServiceCenter, PinNo, MobileNo1, MobileNo2, MobileNo3, MobileNo4, MobileNo5, Content As String
 
 
         Try
@@ -103,8 +103,8 @@ Partial Public Class Form1
             If dr.Read Then
                 blnSendSMS = dr.Item("Table39_24").ToString
                 comNo = dr.Item("Table39_23").ToString
-                password = dr.Item("Table39_20").ToString
-                ServiceCenter = dr.Item("Table39_22").ToString
+                ServiceCenter = dr.Item("Table39_20").ToString
+                PinNo = dr.Item("Table39_22").ToString
                 MobileNo1 = dr.Item("Table39_25").ToString
                 MobileNo2 = dr.Item("Table39_26").ToString
                 MobileNo3 = dr.Item("Table39_27").ToString
@@ -125,7 +125,7 @@ Partial Public Class Form1
             If TrDate = Format(Now(), "yyyy/MM/dd").ToString Then
                 If blnSendSMS = "TRUE" Then
                     If Trim(MobileNo1) <> "" Then
-                        SendSMSQuick(comNo, ServiceCenter, password, MobileNo1, Content)
+                        SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo1, Content)
                         ' Nothing waits for the modem, so these pauses space out the port reopen
                         ' for each recipient. With all five numbers set, the calling thread is
                         ' blocked for 2 + 4 × 3 = 14 s.
@@ -133,22 +133,22 @@ Partial Public Class Form1
                     End If
 
                     If Trim(MobileNo2) <> "" Then
-                        SendSMSQuick(comNo, ServiceCenter, password, MobileNo2, Content)
+                        SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo2, Content)
                         Thread.Sleep(3000)
                     End If
 
                     If Trim(MobileNo3) <> "" Then
-                        SendSMSQuick(comNo, ServiceCenter, password, MobileNo3, Content)
+                        SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo3, Content)
                         Thread.Sleep(3000)
                     End If
 
                     If Trim(MobileNo4) <> "" Then
-                        SendSMSQuick(comNo, ServiceCenter, password, MobileNo4, Content)
+                        SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo4, Content)
                         Thread.Sleep(3000)
                     End If
 
                     If Trim(MobileNo5) <> "" Then
-                        SendSMSQuick(comNo, ServiceCenter, password, MobileNo5, Content)
+                        SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo5, Content)
                         Thread.Sleep(3000)
                     End If
 
@@ -173,7 +173,7 @@ Partial Public Class Form1
         Dim Conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Dim Email1, Email2, Email3, Email4, Email5 As String
         Dim SMTPServer, SMTPPort, SMTPSender, SMTPPassword As String
-        Dim strHTML, strSubject, Str As String
+        Dim strHTML, blnSendEmail, Str As String
         Try
             Conn.Open()
             Dim cmd As New SqlCommand("Select * from Table39", Conn)
@@ -183,7 +183,7 @@ Partial Public Class Form1
                 SMTPServer = dr.Item(9).ToString
                 SMTPPort = dr.Item(30).ToString
                 Str = dr.Item(10).ToString
-                strSubject = dr.Item(13).ToString
+                blnSendEmail = dr.Item(13).ToString
                 SMTPSender = dr.Item(11).ToString
                 SMTPPassword = dr.Item(12).ToString
                 Try
@@ -204,7 +204,7 @@ Partial Public Class Form1
 
             If TrDate = Format(Now(), "yyyy/MM/dd").ToString Then
 
-                If strSubject = "TRUE" Then
+                If blnSendEmail = "TRUE" Then
                     Dim mail As New System.Net.Mail.MailMessage
                     mail.From = New System.Net.Mail.MailAddress(SMTPSender)
                     ' Blank address fields are skipped, and the message goes to the remaining
@@ -462,11 +462,11 @@ Partial Public Class Form1
     Public Function Showlist(ByVal str As String) As Object
         ' Columns are the timestamp, two blanks, a fixed "FFFFFFFFFF", a blank, and the message.
         ' Rows are red on white with no image.
-        Dim itmXYZ As New ListViewItem(New String() {Format(Now(), "yyyy/MM/dd HH:mm:ss").ToString, "", "", "FFFFFFFFFF", "", str}, _
+        Dim item As New ListViewItem(New String() {Format(Now(), "yyyy/MM/dd HH:mm:ss").ToString, "", "", "FFFFFFFFFF", "", str}, _
             -1, Color.Red, Color.White, Nothing)
 
         ' The function never sets a return value, so it always returns Nothing.
-        ListView1.Items.AddRange(New ListViewItem() {itmXYZ})
+        ListView1.Items.AddRange(New ListViewItem() {item})
         ListView1.Refresh()
     End Function
 End Class

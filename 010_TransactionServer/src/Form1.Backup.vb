@@ -16,7 +16,7 @@ Partial Public Class Form1
         Try
             ' Full local path <BackupLocation>\<DB_Name>_full_<yyyyMMdd>.Bak, with one file per
             ' calendar day.
-            Dim BackupDirectory As String = My.Settings.BackupLocation & "\" & DB_Name & "_full_" & DateTime.Now.ToString("yyyyMMdd") & ".Bak"
+            Dim BackupFilePath As String = My.Settings.BackupLocation & "\" & DB_Name & "_full_" & DateTime.Now.ToString("yyyyMMdd") & ".Bak"
             ' The same name without the folder is used as the remote FTP file name.
             Dim fileName As String = DB_Name & "_full_" & DateTime.Now.ToString("yyyyMMdd") & ".Bak"
             If My.Settings.ScheduleBackup.ToString = True Then
@@ -26,32 +26,32 @@ Partial Public Class Form1
                             ' The time gate passes only when both the hour and the minute have
                             ' reached the settings.
                             If DateTime.Now.Minute >= Val(My.Settings.BackupMinute.ToString) Then
-                                StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                StartBackupDB(DB_Name, BackupFilePath, fileName)
                             End If
                         End If
                     Case "WEEKLY"
                         If DateTime.Now.Hour >= Val(My.Settings.BackupHour.ToString) Then
                             If DateTime.Now.Minute >= Val(My.Settings.BackupMinute.ToString) Then
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Monday Then
-                                    If My.Settings.BackupMonday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupMonday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Tuesday Then
-                                    If My.Settings.BackupTuesday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupTuesday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Wednesday Then
-                                    If My.Settings.BackupWednesday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupWednesday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Thursday Then
-                                    If My.Settings.BackupThursday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupThursday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Friday Then
-                                    If My.Settings.BackupFriday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupFriday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Saturday Then
-                                    If My.Settings.BackupSaturday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupSaturday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                                 If DateTime.Now.DayOfWeek = System.DayOfWeek.Sunday Then
-                                    If My.Settings.BackupSunday.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                    If My.Settings.BackupSunday.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                 End If
                             End If
                         End If
@@ -63,29 +63,29 @@ Partial Public Class Form1
                                 If DateTime.Now.Day = Val(My.Settings.BackupDay.ToString) Then
                                     Select Case DateTime.Now.Month
                                         Case 1
-                                            If My.Settings.Backup1.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup1.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 2
-                                            If My.Settings.Backup2.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup2.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 3
-                                            If My.Settings.Backup3.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup3.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 4
-                                            If My.Settings.Backup4.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup4.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 5
-                                            If My.Settings.Backup5.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup5.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 6
-                                            If My.Settings.Backup6.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup6.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 7
-                                            If My.Settings.Backup7.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup7.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 8
-                                            If My.Settings.Backup8.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup8.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 9
-                                            If My.Settings.Backup9.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup9.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 10
-                                            If My.Settings.Backup10.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup10.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 11
-                                            If My.Settings.Backup11.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup11.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                         Case 12
-                                            If My.Settings.Backup12.ToString = True Then StartBackupDB(DB_Name, BackupDirectory, fileName)
+                                            If My.Settings.Backup12.ToString = True Then StartBackupDB(DB_Name, BackupFilePath, fileName)
                                     End Select
                                 End If
                             End If
@@ -99,28 +99,28 @@ Partial Public Class Form1
         TimerScheduleBackup.Enabled = True
     End Sub
 
-    Public Function StartBackupDB(ByVal DB_Name As String, ByVal BackupDirectory As String, ByVal afileName As String) As Boolean
+    Public Function StartBackupDB(ByVal DB_Name As String, ByVal BackupFilePath As String, ByVal afileName As String) As Boolean
         ' The file name carries only the date, so a file already on disk means today's backup
         ' exists; this check stops repeated ticks after the scheduled time from backing up again
         ' that day.
-        If File.Exists(BackupDirectory) = True Then
+        If File.Exists(BackupFilePath) = True Then
             Return True
         Else
-            Dim ConnStr As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
+            Dim Conn As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
             Try
-                ConnStr.Open()
-                Dim SqlComm As SqlCommand = New SqlCommand("BACKUP DATABASE @db TO DISK = @fn;", ConnStr)
+                Conn.Open()
+                Dim SqlComm As SqlCommand = New SqlCommand("BACKUP DATABASE @db TO DISK = @fn;", Conn)
                 ' 0 removes the time limit, because a full backup can outlast the default timeout.
                 SqlComm.CommandTimeout = 0
                 SqlComm.Parameters.AddWithValue("@db", DB_Name)
-                SqlComm.Parameters.AddWithValue("@fn", BackupDirectory)
+                SqlComm.Parameters.AddWithValue("@fn", BackupFilePath)
                 SqlComm.ExecuteNonQuery()
                 If My.Settings.BackupEnableFTP.ToString = True Then
-                    Dim FilePath As New FileInfo(BackupDirectory)
+                    Dim FilePath As New FileInfo(BackupFilePath)
                     If FTPUploadFile(My.Settings.BackupFTPServer.ToString, afileName, FilePath, New System.Net.NetworkCredential(My.Settings.BackupFTPLoginID.ToString, My.Settings.BackupFTPLoginPass.ToString)) = True Then
                         SystemLog("FTP Upload Succeeded")
                     Else
-                        SystemLog("FTP Upload Failed : " & BackupDirectory)
+                        SystemLog("FTP Upload Failed : " & BackupFilePath)
                     End If
 
                 End If
@@ -128,7 +128,7 @@ Partial Public Class Form1
             Catch ex As Exception
                 SystemLog("StartBackupDB : " & ex.Message.ToString)
             Finally
-                ConnStr.Close()
+                Conn.Close()
             End Try
             ' Always returns True. Backup and upload failures are reported only through SystemLog.
             Return True
@@ -226,15 +226,15 @@ Partial Public Class Form1
                 If My.Settings.EventGeneralClear.ToString = True Then
                     ' Each purge opens its own connection inside its own Try, so one failing
                     ' delete does not stop the others.
-                    Dim ConnStr As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
+                    Dim Conn As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
                     Try
-                        ConnStr.Open()
+                        Conn.Open()
                         ' TrDate and TrTime are joined as text and converted to a date by
                         ' DATEDIFF. DATEDIFF(day) counts midnight crossings, so with @days = 30 a
                         ' row from 31 calendar days ago is deleted and one from 30 days ago is
                         ' kept.
                         SqlStr = "Delete from tblTransaction Where DATEDIFF(day,TrDate + ' ' + TrTime,getDate()) > @days And TrCode Not In('Ci','C0')"
-                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, ConnStr)
+                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, Conn)
                         SqlComm.CommandTimeout = 0
                         ' The day count is sent as text for SQL Server to convert; a non-numeric
                         ' setting makes the delete fail, and the failure is only logged.
@@ -243,37 +243,37 @@ Partial Public Class Form1
                     Catch ex As Exception
                         SystemLog("Clear Routine 1 : " & ex.Message.ToString)
                     Finally
-                        ConnStr.Close()
+                        Conn.Close()
                     End Try
                 End If
                 If My.Settings.EventEntryExitClear.ToString = True Then
-                    Dim ConnStr As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
+                    Dim Conn As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
                     Try
-                        ConnStr.Open()
+                        Conn.Open()
                         SqlStr = "Delete from tblTransaction Where DATEDIFF(day,TrDate + ' ' + TrTime,getDate()) > @days And TrCode In('Ci','C0')"
-                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, ConnStr)
+                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, Conn)
                         SqlComm.CommandTimeout = 0
                         SqlComm.Parameters.AddWithValue("@days", My.Settings.EventEntryExitClearDay.ToString)
                         SqlComm.ExecuteNonQuery()
                     Catch ex As Exception
                         SystemLog("Clear Routine 2 : " & ex.Message.ToString)
                     Finally
-                        ConnStr.Close()
+                        Conn.Close()
                     End Try
                 End If
                 If My.Settings.AuditTrialClear.ToString = True Then
-                    Dim ConnStr As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
+                    Dim Conn As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
                     Try
-                        ConnStr.Open()
+                        Conn.Open()
                         SqlStr = "Delete from tblAudittrial Where DATEDIFF(day,aDate,getDate()) > @days"
-                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, ConnStr)
+                        Dim SqlComm As SqlCommand = New SqlCommand(SqlStr, Conn)
                         SqlComm.CommandTimeout = 0
                         SqlComm.Parameters.AddWithValue("@days", My.Settings.AuditTrialClearDay.ToString)
                         SqlComm.ExecuteNonQuery()
                     Catch ex As Exception
                         SystemLog("Clear Routine 3 : " & ex.Message.ToString)
                     Finally
-                        ConnStr.Close()
+                        Conn.Close()
                     End Try
                 End If
             End If

@@ -26,7 +26,7 @@ Partial Public Class Form1
 
     Dim ReceivedStatus As Integer
     Dim boolForceRestart As Boolean
-    Const READ_BUFFER_SIZE As Integer = 255
+    Const MAX_BYTE_VALUE As Integer = 255
     Const PORT_NUM As Integer = 2003           ' the controllers' UDP command port
     Dim CCTVClient As TcpClient
 
@@ -95,7 +95,7 @@ Partial Public Class Form1
             Dim GroupNo As Integer = 0
             Dim ControllerIP As String = ""
             Dim ControllerMAC As String = ""
-            Dim ControllerDesc As String = ""
+            Dim ControllerDoorID As String = ""
             Dim cnn As New SqlConnection(My.MySettings.Default.ConnStr.ToString)
             cnn.Open()
             Dim adp As New SqlDataAdapter("select * from Controller Order By TagName", cnn)
@@ -108,19 +108,19 @@ Partial Public Class Form1
                     If boolForceRestart = True Then Exit For
                     ControllerIP = ds.Tables("Controller").Rows(i).Item("Controller_01").ToString
                     ControllerMAC = ds.Tables("Controller").Rows(i).Item("Controller_09").ToString
-                    ControllerDesc = ds.Tables("Controller").Rows(i).Item("Controller_02").ToString
+                    ControllerDoorID = ds.Tables("Controller").Rows(i).Item("Controller_02").ToString
                     Application.DoEvents()
 
                     ' The timeout comes from the settings. Each controller that does not answer
                     ' blocks the UI for that long. ImageIndex 0 marks online and 1 marks offline.
                     If My.Computer.Network.Ping(ControllerIP, Val(My.MySettings.Default.PingCommandTimeOut)) = True Then
 
-                        Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDesc, ControllerMAC, "Online"}, -1, Color.Empty, Color.White, Nothing)
+                        Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDoorID, ControllerMAC, "Online"}, -1, Color.Empty, Color.White, Nothing)
                         lvitems.ImageIndex = 0
                         ListViewDoor.Items.AddRange(New System.Windows.Forms.ListViewItem() {lvitems})
                     Else
 
-                        Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDesc, ControllerMAC, "Offline"}, -1, Color.Empty, Color.White, Nothing)
+                        Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDoorID, ControllerMAC, "Offline"}, -1, Color.Empty, Color.White, Nothing)
                         lvitems.ImageIndex = 1
                         ListViewDoor.Items.AddRange(New System.Windows.Forms.ListViewItem() {lvitems})
                     End If
@@ -147,7 +147,7 @@ Partial Public Class Form1
             Dim GroupNo As Integer = 0
             Dim ControllerIP As String = ""
             Dim ControllerMAC As String = ""
-            Dim ControllerDesc As String = ""
+            Dim ControllerDoorID As String = ""
             Dim cnn As New SqlConnection(My.MySettings.Default.ConnStr.ToString)
             cnn.Open()
             Dim adp As New SqlDataAdapter("select * from Controller Order By TagName", cnn)
@@ -157,10 +157,10 @@ Partial Public Class Form1
                 For i = 0 To ds.Tables("Controller").Rows.Count - 1
                     ControllerIP = ds.Tables("Controller").Rows(i).Item("Controller_01").ToString
                     ControllerMAC = ds.Tables("Controller").Rows(i).Item("Controller_09").ToString
-                    ControllerDesc = ds.Tables("Controller").Rows(i).Item("Controller_02").ToString
+                    ControllerDoorID = ds.Tables("Controller").Rows(i).Item("Controller_02").ToString
                     Application.DoEvents()
 
-                    Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDesc, ControllerMAC, "Offline"}, -1, Color.Empty, Color.White, Nothing)
+                    Dim lvitems As New ListViewItem(New String() {"", ds.Tables("Controller").Rows(i).Item("TagName").ToString, ControllerIP, ControllerDoorID, ControllerMAC, "Offline"}, -1, Color.Empty, Color.White, Nothing)
                     lvitems.ImageIndex = 1
                     ListViewDoor.Items.AddRange(New System.Windows.Forms.ListViewItem() {lvitems})
 
@@ -285,10 +285,10 @@ Partial Public Class Form1
                     Dim CardNo11 As Integer = 0
                     Dim ControllerIP As String = ""
                     Dim ControllerMAC As String = ""
-                    Dim ControllerDesc As String = ""
+                    Dim ControllerDoorID As String = ""
                     ControllerIP = ds.Tables("Controller").Rows(j).Item("Controller_01").ToString
                     ControllerMAC = ds.Tables("Controller").Rows(j).Item("Controller_09").ToString
-                    ControllerDesc = ds.Tables("Controller").Rows(j).Item("Controller_02").ToString
+                    ControllerDoorID = ds.Tables("Controller").Rows(j).Item("Controller_02").ToString
                     Application.DoEvents()
 
                     ' The 300 ms timeout is fixed here, unlike the status screens, which use
@@ -308,7 +308,7 @@ Partial Public Class Form1
 
                         If My.MySettings.Default.AutoDeleteVisitorCard = True Then
 
-                            If JSendDeleteVisitorCard(ControllerIP, ControllerDesc, CardNo1, DefaultMsg) = False Then
+                            If JSendDeleteVisitorCard(ControllerIP, ControllerDoorID, CardNo1, DefaultMsg) = False Then
                             Else
                                 CheckDeletedVCard = True
                             End If
@@ -325,24 +325,24 @@ Partial Public Class Form1
                 If CheckDeletedVCard = True Then
                     If My.MySettings.Default.FVMSEnable = True Then
 
-                        Dim cnn5 As New SqlConnection(My.MySettings.Default.FVMSConnStr.ToString)
-                        cnn5.Open()
+                        Dim cnnFVMS As New SqlConnection(My.MySettings.Default.FVMSConnStr.ToString)
+                        cnnFVMS.Open()
                         Dim boolCheckOutDateTime As Boolean = False
                         ' TrTime must hold two-digit hour, minute and second at positions 0, 3 and
                         ' 6. A shorter value throws, and the outer Catch then ends the run for all
                         ' remaining cards.
                         Dim CheckOutDateTime As Date = New Date(Today.Year, Today.Month, Today.Day, Val(ds.Tables("CardToDelete").Rows(i).Item("TrTime").ToString.Substring(0, 2)), Val(ds.Tables("CardToDelete").Rows(i).Item("TrTime").ToString.Substring(3, 2)), Val(ds.Tables("CardToDelete").Rows(i).Item("TrTime").ToString.Substring(6, 2)))
 
-                        Dim cm7 As New SqlCommand("Select CheckInDateTime from vis_VisitorCheckInRecord WHERE CheckOutDateTime is Null And CardNo=@CardNo", cnn5)
+                        Dim cmdCheckIn As New SqlCommand("Select CheckInDateTime from vis_VisitorCheckInRecord WHERE CheckOutDateTime is Null And CardNo=@CardNo", cnnFVMS)
                         ' Val followed by CStr normalises the number, so "00123" is looked up as
                         ' "123".
-                        cm7.Parameters.AddWithValue("@CardNo", CStr(Val(CardNo)))
-                        Dim dr7 As SqlDataReader = cm7.ExecuteReader()
+                        cmdCheckIn.Parameters.AddWithValue("@CardNo", CStr(Val(CardNo)))
+                        Dim drCheckIn As SqlDataReader = cmdCheckIn.ExecuteReader()
                         Dim CheckInDateTime As Date
-                        If dr7.Read() Then
-                            CheckInDateTime = dr7("CheckInDateTime")
+                        If drCheckIn.Read() Then
+                            CheckInDateTime = drCheckIn("CheckInDateTime")
                         End If
-                        dr7.Close()
+                        drCheckIn.Close()
 
                         ' If no open check-in is found, CheckInDateTime keeps its default minimum
                         ' value, so the update below runs. It matches no row, and the transaction
@@ -354,7 +354,7 @@ Partial Public Class Form1
                         Else
                             Dim sqlUpdate As String
                             sqlUpdate = "UPDATE vis_VisitorCheckInRecord SET CheckOutDateTime = @CheckOutDateTime WHERE CheckOutDateTime is Null And CardNo=@CardNo"
-                            Dim cm2 As New SqlCommand(sqlUpdate, cnn5)
+                            Dim cm2 As New SqlCommand(sqlUpdate, cnnFVMS)
                             ' The checkout is stamped with the current time, not the card's
                             ' transaction time.
                             cm2.Parameters.Add("@CheckOutDateTime", SqlDbType.DateTime).Value = Now()
@@ -376,7 +376,7 @@ Partial Public Class Form1
                             cm6.Parameters.AddWithValue("@ID", ds.Tables("CardToDelete").Rows(i).Item("ID"))
                             cm6.ExecuteNonQuery()
                         End If
-                        cnn5.Close()
+                        cnnFVMS.Close()
                     Else
                         Dim sqlStr As String = ""
                         Try
@@ -442,9 +442,9 @@ Partial Public Class Form1
 
 
     Private Sub PreferencesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreferencesToolStripMenuItem.Click
-        Dim objPraa As New Preferences
-        objPraa.SetParent(Me)
-        objPraa.ShowDialog()
+        Dim objPreferences As New Preferences
+        objPreferences.SetParent(Me)
+        objPreferences.ShowDialog()
 
         Try
             ' The setting is in minutes. For example, 5 gives 300000 ms. A blank or zero value
@@ -562,7 +562,7 @@ Partial Public Class Form1
 
             strstep = "3"
 
-            udpClient.Connect(IPAddress.Parse(IP), 2003)
+            udpClient.Connect(IPAddress.Parse(IP), PORT_NUM)
 
             Dim bytes As Integer = udpClient.Send(aData, aData.Length)
 
@@ -620,7 +620,7 @@ Partial Public Class Form1
 
             GetByteCheckSum(aData)
 
-            udpClientVD.Connect(IPAddress.Parse(IP), 2003)
+            udpClientVD.Connect(IPAddress.Parse(IP), PORT_NUM)
             ' Clears the shared status before sending, so a reply left over from an earlier packet
             ' is not counted as the answer to this one.
             ReceivedStatus = 0
@@ -659,11 +659,11 @@ Partial Public Class Form1
             i += 1
         Loop
 
-        ' READ_BUFFER_SIZE is 255 here, so this is the largest value one byte can hold. Each 256
+        ' MAX_BYTE_VALUE is 255 here, so this is the largest value one byte can hold. Each 256
         ' taken off the sum adds one to the high byte.
-        If Sum > READ_BUFFER_SIZE Then
+        If Sum > MAX_BYTE_VALUE Then
             ByteOverFlow = 0
-            Do While Sum > READ_BUFFER_SIZE
+            Do While Sum > MAX_BYTE_VALUE
                 ByteOverFlow += 1
                 Sum -= 256
             Loop

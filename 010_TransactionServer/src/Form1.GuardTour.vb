@@ -326,7 +326,7 @@ Partial Public Class Form1
 
             Dim s As String = ""
             Dim sParams As New List(Of SqlParameter)
-            Dim GradePeriod As Integer = 0
+            Dim GracePeriod As Integer = 0
             'get gt route
             Dim da_GTRoute As New SqlDataAdapter("Select * from GTRoute Inner Join GTTimeSchedule ON GTRoute.SchID = GTTimeSchedule.SchID Where GTRoute.RouteID=@RouteID", cnRouteProcess)
             da_GTRoute.SelectCommand.Parameters.AddWithValue("@RouteID", routeid)
@@ -369,7 +369,7 @@ Partial Public Class Form1
                     SystemLog("Create Route Process : Convert DT" & ex.Message.ToString)
                 End Try
                 ' These minutes are added to each EndTime to give RealEndTime.
-                GradePeriod = ds_GTRoute.Tables(0).Rows(0).Item("GracePeriod")
+                GracePeriod = ds_GTRoute.Tables(0).Rows(0).Item("GracePeriod")
 
                 Dim CP As String = ""
                 Dim CPMin As String = ""
@@ -397,7 +397,7 @@ Partial Public Class Form1
                         ' Val returns 0 for an empty or non-numeric CPMin. That gives a
                         ' zero-length window that ends at its own StartTime.
                         s = s & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin))), "MM/dd/yyyy hh:mm:ss tt") & "',"
-                        s = s & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin)) + GradePeriod), "MM/dd/yyyy hh:mm:ss tt") & "',"
+                        s = s & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin)) + GracePeriod), "MM/dd/yyyy hh:mm:ss tt") & "',"
                         s = s & "@CPMin" & k & ","
                         sParams.Add(New SqlParameter("@CPMin" & k, ds_GTRoute.Tables(0).Rows(0).Item(CPMin).ToString))
                         ' An empty Status marks the row as unresolved for TimerGT_Tick.

@@ -51,7 +51,7 @@ Partial Public Class Form1
             conn.Open()
             Dim cmd As New SqlCommand("Select " & Field & " from Controller WHere Controller_01 = @IP AND Controller_02 = @DoorID", conn)
             cmd.Parameters.AddWithValue("@IP", If(IP, ""))
-            cmd.Parameters.AddWithValue("@DoorID", CStr(DoorID))
+            cmd.Parameters.AddWithValue("@DoorID", DoorID)
             Dim dr As SqlDataReader = cmd.ExecuteReader
             GetControllerField = ""
             If dr.Read() Then GetControllerField = dr(Field).ToString
@@ -89,7 +89,7 @@ Partial Public Class Form1
     ''' Returns the TRANSACTIONS text for a code, or "" when no row matches or the query fails.
     ''' </summary>
     Public Function GetTrTransaction(ByVal Code As String) As String
-        Dim CardType As String = ""
+        Dim TransactionName As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
         Try
@@ -100,13 +100,13 @@ Partial Public Class Form1
             cmdAlarm.Parameters.AddWithValue("@Code", If(Code, ""))
             Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
             If drAlarm.Read() Then
-                CardType = drAlarm("TRANSACTIONS").ToString
+                TransactionName = drAlarm("TRANSACTIONS").ToString
             Else
-                CardType = ""
+                TransactionName = ""
             End If
             drAlarm.Close()
 
-            Return CardType
+            Return TransactionName
 
         Catch ex As Exception
             Return ""
@@ -123,7 +123,7 @@ Partial Public Class Form1
     ''' FVMSEnable. Returns "" on no match or failure.
     ''' </summary>
     Public Function GetCardName(ByVal CardNo As String) As String
-        Dim bolTempCard As Boolean = True
+        Dim foundInCardDB As Boolean = True
         Dim CardName As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
@@ -135,13 +135,13 @@ Partial Public Class Form1
             If drAlarm.Read() Then
                 CardName = drAlarm("NAME").ToString
             Else
-                bolTempCard = False
+                foundInCardDB = False
             End If
             ' The reader must be closed before cmdAlarm1 runs on the same connection, because a
             ' SqlConnection allows only one open reader.
             drAlarm.Close()
 
-            If Not bolTempCard Then
+            If Not foundInCardDB Then
                 'change to get visitor system db name
                 If My.Settings.FVMSEnable Then
                     ' The first connection is no longer needed. Finally still closes and disposes
@@ -190,7 +190,7 @@ Partial Public Class Form1
 
     Public Function GetTempCardNo(ByVal CardNo As String) As String
         Dim bolTempCard As Boolean = True
-        Dim CardName As String = ""
+        Dim OriginalCardNo As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
         Try
@@ -200,11 +200,11 @@ Partial Public Class Form1
             cmdAlarm.Parameters.AddWithValue("@TempCardNo", If(CardNo, ""))
             Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
             If drAlarm.Read() Then
-                CardName = drAlarm("OriCardNo").ToString
+                OriginalCardNo = drAlarm("OriCardNo").ToString
             End If
             drAlarm.Close()
 
-            Return CardName
+            Return OriginalCardNo
 
         Catch ex As Exception
             ' A failure returns the input unchanged, but a missing row returns "". Callers cannot
@@ -218,7 +218,7 @@ Partial Public Class Form1
     End Function
 
     Public Function GetCardImage(ByVal CardNo As String) As Byte()
-        Dim bolTempCard As Boolean = True
+        Dim foundInCardDB As Boolean = True
         Dim CardImage As Byte()
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
@@ -232,7 +232,7 @@ Partial Public Class Form1
                 ' a missing row return Nothing.
                 CardImage = DR("Photo")
             Else
-                bolTempCard = False
+                foundInCardDB = False
             End If
             DR.Close()
 
@@ -343,7 +343,7 @@ Partial Public Class Form1
     End Function
 
     Public Function GetCardType(ByVal CardNo As String) As String
-        Dim bolTempCard As Boolean = True
+        Dim foundInCardDB As Boolean = True
         Dim CardType As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
@@ -357,11 +357,11 @@ Partial Public Class Form1
                 ' "" when any query fails.
                 CardType = "0"
             Else
-                bolTempCard = False
+                foundInCardDB = False
             End If
             drAlarm.Close()
 
-            If Not bolTempCard Then
+            If Not foundInCardDB Then
                 If My.Settings.FVMSEnable Then
                     conn.Close()
                     Dim conn1 As New SqlConnection(My.Settings.FVMSConnStr.ToString)
@@ -484,8 +484,7 @@ Partial Public Class Form1
         ' Reconnect is tried only once SQLFailConnectCounter reaches 5. Below that the timer is
         ' re-armed and "DB Down !" is still logged on every tick.
         If SQLFailConnectCounter >= 5 Then
-            Dim ConnectionStr As String = My.Settings.ConnStr.ToString
-            Dim conn As New SqlConnection(ConnectionStr)
+            Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
             Try
 
                 conn.Open()
@@ -524,8 +523,7 @@ Partial Public Class Form1
     ''' Proves only that a connection opens. No query is run.
     ''' </summary>
     Public Function CheckConnection() As Boolean
-        Dim ConnectionStr As String = My.Settings.ConnStr.ToString
-        Dim Sqlconn As SqlConnection = New SqlConnection(ConnectionStr)
+        Dim Sqlconn As SqlConnection = New SqlConnection(My.Settings.ConnStr.ToString)
         CheckConnection = False
         Try
             Sqlconn.Open()

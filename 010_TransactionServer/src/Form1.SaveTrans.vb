@@ -13,14 +13,14 @@ Partial Public Class Form1
     Sub SaveTrans(ByVal auid, ByVal ASrcIP, ByVal aid, ByVal ayear, ByVal AMonth, ByVal aday, ByVal ahour, ByVal aminute, ByVal asecond, ByVal aeventid, ByVal acode)
 
 
-        Dim mycmd10 As SqlCommand
-        Dim mycmd11 As SqlCommand
+        Dim cmdLive As SqlCommand
+        Dim cmdTrans4 As SqlCommand
         Dim str As String
         Dim strInsertQuery As String
         Dim strTransaction, strCheckUnitNo, StrControllerName, strTrCode, strTrName As String
         Dim strCardType As String
         Dim TrDate, TrTime, strCurrentPTR As String
-        Dim StrXStr As String
+        Dim strCardNo As String
         Dim strstaffno As String
         Dim cmd1 As SqlCommand
         '**********************    Lookup Date from Year,Month and Day ********************
@@ -37,21 +37,21 @@ Partial Public Class Form1
         '****************** Lookup Time from Hour,Second and Minute ******************************
         TrTime = Format(Val(aHour), "00") & ":" & Format(Val(aMinute), "00") & ":" & Format(Val(aSecond), "00")
 
-        StrXStr = Format(aEventID, "0000000000")
-        If StrXStr.Contains("-") Then
-            If StrXStr <> "-0000000001" Then
+        strCardNo = Format(aEventID, "0000000000")
+        If strCardNo.Contains("-") Then
+            If strCardNo <> "-0000000001" Then
                 ' A negative event ID is reinterpreted as an unsigned 32-bit value. For example,
                 ' -2 becomes 4294967294 and is stored as "4294967294". Only -1 keeps its signed
                 ' form.
-                StrXStr = Format(System.BitConverter.ToUInt32(System.BitConverter.GetBytes(CLng(StrXStr)), 0), "0000000000")
+                strCardNo = Format(System.BitConverter.ToUInt32(System.BitConverter.GetBytes(CLng(strCardNo)), 0), "0000000000")
             End If
         End If
 
 
         If My.Settings.Debug Then DebugLog("TrDate : " & TrDate & " , TrTime : " & TrTime & " -> " & auid & ":" & ASrcIP & ":" & aid & ":" & aYear & ":" & AMonth & ":" & aDay & ":" & aHour & ":" & aMinute & ":" & ASecond & ":" & aEventID & ":" & ACode)
         '******************* Check Invalid event for 0016777215******************************
-        If StrXStr = "0016777215" Then
-            StrXStr = "FFFFFFFFFF"
+        If strCardNo = "0016777215" Then
+            strCardNo = "FFFFFFFFFF"
         End If
 
         strCheckUnitNo = GetUnitNoByIP(ASrcIP, aid)
@@ -61,37 +61,37 @@ Partial Public Class Form1
         StrControllerName = GetTagNameByIP(ASrcIP, aid)
         ' The card type comes from the number as received, before any temporary-card replacement
         ' below. The record therefore keeps the type of the original number.
-        strCardType = GetCardType(StrXStr)
+        strCardType = GetCardType(strCardNo)
 
         Select Case strTransaction
             '*********************** Transaction for Door Event ********************************
             Case "C%", "CO"
-                StrXStr.Replace("-", "")
+                strCardNo.Replace("-", "")
                 ' For door events the event ID is a zone number on this controller, looked up by
                 ' controller name.
-                strTrName = GetAlarmZone(StrControllerName, Val(StrXStr))
+                strTrName = GetAlarmZone(StrControllerName, Val(strCardNo))
                 SystemLog("TrCode = " & strTransaction & " -- TrName = " & strTrName)
                 '********************** Transaction for Output Detail Event ***************************
             Case "D0", "D1", "D2", "D3", "D4", "D5", "D6", "D7", "D8", "D9", "DA", "DB", "DC", "DD"
-                StrXStr.Replace("-", "")
-                strTrName = GetIOOutputName(StrControllerName, Val(StrXStr))
+                strCardNo.Replace("-", "")
+                strTrName = GetIOOutputName(StrControllerName, Val(strCardNo))
                 ' The point number is padded back to ten digits, for example 3 becomes
                 ' "0000000003".
-                StrXStr = Format(Val(StrXStr), "0000000000")
+                strCardNo = Format(Val(strCardNo), "0000000000")
                 '********************* Transaction for Input Detail Event ***************************
             Case "FA", "FB"
-                StrXStr.Replace("-", "")
-                strTrName = GetIOInputName(StrControllerName, Val(StrXStr))
-                StrXStr = Format(Val(StrXStr), "0000000000")
+                strCardNo.Replace("-", "")
+                strTrName = GetIOInputName(StrControllerName, Val(strCardNo))
+                strCardNo = Format(Val(strCardNo), "0000000000")
                 '******************** Transaction for Card Transaction Number *************************
             Case Else
-                strTrName = GetCardName(StrXStr)
+                strTrName = GetCardName(strCardNo)
                 '******************** Fix Temporary Access Card No. ***********************************
-                If CheckTempCard(StrXStr) Then
+                If CheckTempCard(strCardNo) Then
                     ' A temporary card is recorded under the number GetTempCardNo returns, and its
                     ' name is read again for that number.
-                    StrXStr = GetTempCardNo(StrXStr)
-                    strTrName = GetCardName(StrXStr)
+                    strCardNo = GetTempCardNo(strCardNo)
+                    strTrName = GetCardName(strCardNo)
                 End If
         End Select
         '******************** Get Out Button Press for Users want open the door *******************
@@ -99,9 +99,9 @@ Partial Public Class Form1
         Select Case strTransaction
             Case "Cd", "C#", "C@", "C5", "C6", "C7", "C8", "C9", "CA", "CB", "CC", "CE", "CF", "CG", "Ck", "Cl", "Cr", "Cs", "Ct", "C[", "C]", "38", "7B"
                 ' These events carry no card, so the card number is stored as "FFFFFFFFFF".
-                StrXStr = "FFFFFFFFFF"
+                strCardNo = "FFFFFFFFFF"
             Case "C$", "C@", "C^", "C4", "Cd", "CV"
-                StrXStr = "FFFFFFFFFF"
+                strCardNo = "FFFFFFFFFF"
                 '******************** Fix On-Line Access Reader Transaction *******************************
             Case "CI", "C0"
                 Try
@@ -116,10 +116,10 @@ Partial Public Class Form1
                             strInOutFlag = "O"
                         End If
                         Dim strCardLine As String = ""
-                        strstaffno = GetStaffNoByCard(StrXStr)
+                        strstaffno = GetStaffNoByCard(strCardNo)
                         ' The line is unit, in/out flag, date, time, card and staff number. The
                         ' log key is TrDate with the slashes removed.
-                        strCardLine = strCheckUnitNo & "," & strInOutFlag & "," & TrDate & "," & TrTime & "," & StrXStr & "," & strstaffno
+                        strCardLine = strCheckUnitNo & "," & strInOutFlag & "," & TrDate & "," & TrTime & "," & strCardNo & "," & strstaffno
                         AttLog(strCardLine, TrDate.Replace("/", ""))
                     End If
                 Catch exp As Exception
@@ -156,7 +156,7 @@ Partial Public Class Form1
                 Dim cmdTrans As New SqlCommand(str, mycon)
                 cmdTrans.Parameters.AddWithValue("@TrDate", TrDate)
                 cmdTrans.Parameters.AddWithValue("@TrTime", TrTime)
-                cmdTrans.Parameters.AddWithValue("@CardNo", StrXStr)
+                cmdTrans.Parameters.AddWithValue("@CardNo", strCardNo)
                 cmdTrans.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
                 cmdTrans.Parameters.AddWithValue("@Transaction", strTrCode)
                 cmdTrans.Parameters.AddWithValue("@TrCode", strTransaction)
@@ -200,20 +200,20 @@ Partial Public Class Form1
                     strInsertQuery = strInsertQuery & "@Type,"
                     strInsertQuery = strInsertQuery & "@TrCurrentPtr)"
 
-                    mycmd10 = New SqlCommand(strInsertQuery, mycon)
-                    mycmd10.Parameters.AddWithValue("@ID", CStr(GetCurrentTransactionID()))
-                    mycmd10.Parameters.AddWithValue("@TrDate", TrDate)
-                    mycmd10.Parameters.AddWithValue("@TrTime", TrTime)
-                    mycmd10.Parameters.AddWithValue("@CardNo", StrXStr)
-                    mycmd10.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
-                    mycmd10.Parameters.AddWithValue("@Transaction", strTrCode)
-                    mycmd10.Parameters.AddWithValue("@TrCode", strTransaction)
-                    mycmd10.Parameters.AddWithValue("@TrController", StrControllerName)
-                    mycmd10.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
-                    mycmd10.Parameters.AddWithValue("@Type", Val(strCardType))
-                    mycmd10.Parameters.AddWithValue("@TrCurrentPtr", CStr(auid))
-                    mycmd10.ExecuteNonQuery()
-                    mycmd10.Dispose()
+                    cmdLive = New SqlCommand(strInsertQuery, mycon)
+                    cmdLive.Parameters.AddWithValue("@ID", CStr(GetCurrentTransactionID()))
+                    cmdLive.Parameters.AddWithValue("@TrDate", TrDate)
+                    cmdLive.Parameters.AddWithValue("@TrTime", TrTime)
+                    cmdLive.Parameters.AddWithValue("@CardNo", strCardNo)
+                    cmdLive.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
+                    cmdLive.Parameters.AddWithValue("@Transaction", strTrCode)
+                    cmdLive.Parameters.AddWithValue("@TrCode", strTransaction)
+                    cmdLive.Parameters.AddWithValue("@TrController", StrControllerName)
+                    cmdLive.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
+                    cmdLive.Parameters.AddWithValue("@Type", Val(strCardType))
+                    cmdLive.Parameters.AddWithValue("@TrCurrentPtr", CStr(auid))
+                    cmdLive.ExecuteNonQuery()
+                    cmdLive.Dispose()
 
                     tblTransactionLiveCounter = tblTransactionLiveCounter + 1
                     ' This keeps tblTransactionLive near 50 rows. Once the counter passes 50, each
@@ -248,19 +248,19 @@ Partial Public Class Form1
                             strInsertQuery = strInsertQuery & "@TrName,"
                             strInsertQuery = strInsertQuery & "@Type,"
                             strInsertQuery = strInsertQuery & "@TrCamTag)"
-                            mycmd11 = New SqlCommand(strInsertQuery, mycon)
-                            mycmd11.Parameters.AddWithValue("@TrDate", TrDate)
-                            mycmd11.Parameters.AddWithValue("@TrTime", TrTime)
-                            mycmd11.Parameters.AddWithValue("@CardNo", StrXStr)
-                            mycmd11.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
-                            mycmd11.Parameters.AddWithValue("@Transaction", strTrCode)
-                            mycmd11.Parameters.AddWithValue("@TrCode", strTransaction)
-                            mycmd11.Parameters.AddWithValue("@TrController", StrControllerName)
-                            mycmd11.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
-                            mycmd11.Parameters.AddWithValue("@Type", Val(strCardType))
-                            mycmd11.Parameters.AddWithValue("@TrCamTag", CStr(auid))
-                            mycmd11.ExecuteNonQuery()
-                            mycmd11.Dispose()
+                            cmdTrans4 = New SqlCommand(strInsertQuery, mycon)
+                            cmdTrans4.Parameters.AddWithValue("@TrDate", TrDate)
+                            cmdTrans4.Parameters.AddWithValue("@TrTime", TrTime)
+                            cmdTrans4.Parameters.AddWithValue("@CardNo", strCardNo)
+                            cmdTrans4.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
+                            cmdTrans4.Parameters.AddWithValue("@Transaction", strTrCode)
+                            cmdTrans4.Parameters.AddWithValue("@TrCode", strTransaction)
+                            cmdTrans4.Parameters.AddWithValue("@TrController", StrControllerName)
+                            cmdTrans4.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
+                            cmdTrans4.Parameters.AddWithValue("@Type", Val(strCardType))
+                            cmdTrans4.Parameters.AddWithValue("@TrCamTag", CStr(auid))
+                            cmdTrans4.ExecuteNonQuery()
+                            cmdTrans4.Dispose()
                         End If
                     End If
                 End If
@@ -275,7 +275,7 @@ Partial Public Class Form1
                 ListView1.Items.RemoveAt(ListView1.Items.Count - 1)
             End If
             ListView1.BeginUpdate()
-            Dim ListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, strCheckUnitNo, StrControllerName, StrXStr, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
+            Dim ListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, strCheckUnitNo, StrControllerName, strCardNo, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
             ListView1.Items.AddRange(New ListViewItem() {ListItem})
             ListView1.EndUpdate()
             If CCTVStatus Then
@@ -284,10 +284,10 @@ Partial Public Class Form1
                     ' The CCTV line uses the server's current clock, not the event's date and
                     ' time. Its fields are auid, IP, controller, year, month, day, hour, minute,
                     ' second, card, code and transaction name.
-                    StrCCTV = auid & "," & ASrcIP & "," & StrControllerName & "," & Format(Date.Now, "yyyy").ToString & "," & Format(Date.Now, "MM").ToString & "," & Format(Date.Now, "dd").ToString & "," & Format(Date.Now, "HH").ToString & "," & Format(Date.Now, "mm").ToString & "," & Format(Date.Now, "ss").ToString & "," & StrXStr & "," & strTransaction & "," & strTrCode
+                    StrCCTV = auid & "," & ASrcIP & "," & StrControllerName & "," & Format(Date.Now, "yyyy").ToString & "," & Format(Date.Now, "MM").ToString & "," & Format(Date.Now, "dd").ToString & "," & Format(Date.Now, "HH").ToString & "," & Format(Date.Now, "mm").ToString & "," & Format(Date.Now, "ss").ToString & "," & strCardNo & "," & strTransaction & "," & strTrCode
                     SystemLog("CCTV : " & StrCCTV)
                     SendData(StrCCTV)
-                    Dim CCTVListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, "CCTV", StrControllerName, StrXStr, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
+                    Dim CCTVListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, "CCTV", StrControllerName, strCardNo, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
                     ListView1.Items.AddRange(New ListViewItem() {CCTVListItem})
                     ListView1.EndUpdate()
 
@@ -299,10 +299,10 @@ Partial Public Class Form1
             ' Alerts are sent only after the saves and the list update finish without an uncaught
             ' error.
             If CheckEmail(strTransaction) Then
-                SendEmail(strTransaction, StrControllerName, StrXStr, strTrCode, TrDate, TrTime)
+                SendEmail(strTransaction, StrControllerName, strCardNo, strTrCode, TrDate, TrTime)
             End If
             If CheckSMS(strTransaction) Then
-                SendSMS(strTransaction, StrControllerName, StrXStr, strTrCode, TrDate, TrTime)
+                SendSMS(strTransaction, StrControllerName, strCardNo, strTrCode, TrDate, TrTime)
             End If
         Catch ex As Exception
             SystemLog("SaveTrans : " & ex.Message.ToString)

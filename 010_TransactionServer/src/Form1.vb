@@ -87,22 +87,22 @@ Partial Public Class Form1
 
     Private Sub PollTImer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PollTImer.Tick
 
-        Dim tstatus As Integer
+        Dim transCode As Integer
         Dim tday As Integer
-        Dim bcount As Long
+        Dim transCard As Long
         Dim thour As Integer
-        Dim nofield As Integer
+        Dim transDoor As Integer
         Dim tminutes As Integer
         Dim tmonth As Integer
         Dim tseconds As Integer
         Dim TransDevID As String = ""
-        Dim transdate As Long
+        Dim transPointer As Long
         Dim tyear As Integer
         Dim status As Long
         Dim squote As String
         squote = "'"
 
-        Dim Transtest As Boolean
+        Dim isRepeat As Boolean
 
         ' Disabled first so the timer cannot fire again while this drain runs. Only the next
         ' OnTransactionAvailable turns it back on, so stopping early leaves the rest queued until
@@ -113,16 +113,16 @@ Partial Public Class Form1
 
             Do
 
-                status = transobj.GetTransaction(transdate, TransDevID, nofield, tyear, tmonth, tday, thour, tminutes, tseconds, bcount, tstatus)
+                status = transobj.GetTransaction(transPointer, TransDevID, transDoor, tyear, tmonth, tday, thour, tminutes, tseconds, transCard, transCode)
                 ' A transaction is a repeat when its device and day, hour, minute and second match
                 ' the last one handled. Month and year are not compared.
-                Transtest = TransDevID = Me.aLastIP And tday = Me.aLastDay _
+                isRepeat = TransDevID = Me.aLastIP And tday = Me.aLastDay _
                                                       And thour = Me.aLastHour _
                                                       And tminutes = Me.aLastMinute _
                                                       And tseconds = Me.aLastSecond
 
 
-                If Transtest = True Then
+                If isRepeat = True Then
                 Else
 
                     Me.aLastIP = TransDevID
@@ -133,18 +133,18 @@ Partial Public Class Form1
 
                     If status <> -1 Then
                         GlobalBoolEvent = True
-                        If tmonth = 0 Then SystemLog("Invalid Transaction Date : " & transdate & ":" & TransDevID & ":" & _
-                                                nofield & ":" & tyear & ":" & tmonth & ":" & tday & ":" & thour & ":" & _
-                                                tminutes & ":" & tseconds & ":" & bcount & ":" & tstatus)
+                        If tmonth = 0 Then SystemLog("Invalid Transaction Date : " & transPointer & ":" & TransDevID & ":" & _
+                                                transDoor & ":" & tyear & ":" & tmonth & ":" & tday & ":" & thour & ":" & _
+                                                tminutes & ":" & tseconds & ":" & transCard & ":" & transCode)
                         ' A zero year means an invalid date, so the entry is logged and not
                         ' stored.
                         If tyear = 0 Then
-                            SystemLog("Invalid Transaction Date : " & transdate & ":" & TransDevID & ":" & _
-                                nofield & ":" & tyear & ":" & tmonth & ":" & tday & ":" & thour & ":" & _
-                                tminutes & ":" & tseconds & ":" & bcount & ":" & tstatus)
+                            SystemLog("Invalid Transaction Date : " & transPointer & ":" & TransDevID & ":" & _
+                                transDoor & ":" & tyear & ":" & tmonth & ":" & tday & ":" & thour & ":" & _
+                                tminutes & ":" & tseconds & ":" & transCard & ":" & transCode)
                         Else
-                            SaveTrans(transdate, TransDevID, nofield, tyear, tmonth, tday, thour, _
-                                      tminutes, tseconds, bcount, tstatus)
+                            SaveTrans(transPointer, TransDevID, transDoor, tyear, tmonth, tday, thour, _
+                                      tminutes, tseconds, transCard, transCode)
                             Me.ListView1.Refresh()
                         End If
 

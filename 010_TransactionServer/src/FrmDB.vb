@@ -21,7 +21,7 @@ Public Class FrmDB
     ''' being checked, so each block tests Checked. The two panels share one position, so
     ''' BringToFront decides which one is seen.
     ''' </summary>
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDaily.CheckedChanged, chkWeekly.CheckedChanged, chkMonthly.CheckedChanged
+    Private Sub BackupType_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkDaily.CheckedChanged, chkWeekly.CheckedChanged, chkMonthly.CheckedChanged
         If chkDaily.Checked = True Then
             PanelWeekly.Enabled = False
             PanelMonthly.Enabled = False
@@ -87,7 +87,7 @@ Public Class FrmDB
         Next
 
         ' LoadConfig runs after ShowRecord. Setting the radio buttons there fires
-        ' RadioButton1_CheckedChanged, so the panels follow the saved backup type.
+        ' BackupType_CheckedChanged, so the panels follow the saved backup type.
         ShowRecord()
         LoadConfig()
 
@@ -164,47 +164,47 @@ Public Class FrmDB
             ' Express gets a cap. '%2008 R2%' must be tested before '%2008%', because the shorter
             ' pattern matches both.
             Dim sSQL As String = "SELECT d.server_name, d.sversion_name, d.edition, max_db_size_in_gb = CASE WHEN engine_edition = 4   THEN     CASE       WHEN d.sversion_name LIKE '%2012%' THEN 10       WHEN d.sversion_name LIKE '%2008 R2%' THEN 10       WHEN d.sversion_name LIKE '%2008%' THEN 4       WHEN d.sversion_name LIKE '%2005%' THEN 4  End      ELSE -1  End  FROM ( SELECT sversion_name = SUBSTRING(v.ver, 0, CHARINDEX('-', v.ver) - 1), engine_edition = SERVERPROPERTY('EngineEdition') , edition = SERVERPROPERTY('Edition') , server_name = SERVERPROPERTY('ServerName') FROM (SELECT ver = @@VERSION) v ) d "
-            Dim qRemarCom As New SqlCommand(sSQL, Cnn)
-            Dim qRemarReader As SqlDataReader = qRemarCom.ExecuteReader
-            If qRemarReader.Read Then
-                lblSqlServer.Text = qRemarReader.Item("server_name")
-                lblSqlserverver.Text = "(" & qRemarReader.Item("sversion_name") & ")"
+            Dim cmd As New SqlCommand(sSQL, Cnn)
+            Dim reader As SqlDataReader = cmd.ExecuteReader
+            If reader.Read Then
+                lblSqlServer.Text = reader.Item("server_name")
+                lblSqlserverver.Text = "(" & reader.Item("sversion_name") & ")"
 
-                database_size = qRemarReader.Item("max_db_size_in_gb") & " GB"
+                database_size = reader.Item("max_db_size_in_gb") & " GB"
                 ' A cap of -1 means no cap is known, and the figure becomes free space on C: in
                 ' MB. Otherwise it is the cap in GB times 1000, e.g. 10 gives 10000.
-                If qRemarReader.Item("max_db_size_in_gb").ToString = "-1" Then
+                If reader.Item("max_db_size_in_gb").ToString = "-1" Then
                     Dim sDrive As System.IO.DriveInfo
                     sDrive = My.Computer.FileSystem.GetDriveInfo("C:\")
                     FreeDriveSpaceDisplay = BytesToMegabytes(sDrive.TotalFreeSpace)
                 Else
-                    FreeDriveSpaceDisplay = Val(qRemarReader.Item("max_db_size_in_gb")) * 1000
+                    FreeDriveSpaceDisplay = Val(reader.Item("max_db_size_in_gb")) * 1000
                 End If
 
 
             End If
-            qRemarReader.Close()
+            reader.Close()
             ' size counts 8 KB pages, so size*8/1024 gives whole MB with integer division.
             ' Example: 1280 pages gives 10 MB. sys.database_files lists only the files of the
             ' connection's current database.
-            qRemarCom = New SqlCommand("SELECT file_id, name, type_desc, physical_name, size, max_size,CONVERT(VARCHAR,size*8/1024)+' MB' AS SizeInMB FROM sys.database_files", Cnn)
-            qRemarReader = qRemarCom.ExecuteReader
+            cmd = New SqlCommand("SELECT file_id, name, type_desc, physical_name, size, max_size,CONVERT(VARCHAR,size*8/1024)+' MB' AS SizeInMB FROM sys.database_files", Cnn)
+            reader = cmd.ExecuteReader
 
             Dim totalsize As String
 
-            While qRemarReader.Read
+            While reader.Read
                 ' ROWS is a data file and LOG is the log file. With several data files, the last
                 ' one read is the one shown.
-                Select Case qRemarReader.Item("type_desc")
+                Select Case reader.Item("type_desc")
                     Case "ROWS"
-                        lblDBSize.Text = qRemarReader.Item("SizeInMB") & " / " & database_size
-                        totalsize = qRemarReader.Item("SizeInMB").ToString.Replace(" MB", "")
+                        lblDBSize.Text = reader.Item("SizeInMB") & " / " & database_size
+                        totalsize = reader.Item("SizeInMB").ToString.Replace(" MB", "")
                     Case "LOG"
-                        lblDBLogZie.Text = qRemarReader.Item("SizeInMB")
+                        lblDBLogZie.Text = reader.Item("SizeInMB")
                 End Select
 
             End While
-            qRemarReader.Close()
+            reader.Close()
             Cnn.Close()
 
 
@@ -218,12 +218,11 @@ Public Class FrmDB
     ''' Rounds to two decimals by formatting and parsing back. Example: 5368709120 bytes gives 5120.
     ''' </summary>
     Public Function BytesToMegabytes(ByVal Bytes As Double) As Double
-        Dim megabytes As Double = CDbl((Bytes / 1024) / 1024)
-        Return CDbl(Format(megabytes, "###,###,##0.00"))
+        Return CDbl(Format(Bytes / 1024 / 1024, "###,###,##0.00"))
     End Function
 
 
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackupNow.Click
+    Private Sub btnBackupNow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBackupNow.Click
         Dim thWF As ProgressForm = Nothing
         If MsgBox("Are you sure to backup the database now ? ", vbYesNo, "Backup") = vbYes Then
 
@@ -287,14 +286,14 @@ Public Class FrmDB
     End Sub
 
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseDir.Click
+    Private Sub btnBrowseDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseDir.Click
         If FolderBrowserDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtLocation.Text = FolderBrowserDialog1.SelectedPath
         End If
     End Sub
 
 
-    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseFile.Click
+    Private Sub btnBrowseFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseFile.Click
         If dlgFolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
             Try
@@ -308,7 +307,7 @@ Public Class FrmDB
         End If
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestoreNow.Click
+    Private Sub btnRestoreNow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestoreNow.Click
         If MsgBox("Are you sure to restore the database now ? ", vbYesNo, "Restore") = vbYes Then
             If System.IO.File.Exists(txtLocationRestore.Text) Then
                 Try
@@ -380,7 +379,7 @@ Public Class FrmDB
         End Try
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReduceLog.Click
+    Private Sub btnReduceLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReduceLog.Click
         If MsgBox("Are you sure to process DB log maintenance now ? ", vbYesNo, "Restore") = vbYes Then
             ' SIMPLE recovery lets the log truncate, so SHRINKFILE can release space down to a 1
             ' MB target. Switching back to FULL needs a new full backup before log backups can
@@ -401,9 +400,9 @@ Public Class FrmDB
                 thWF.Show()
                 thWF.Refresh()
 
-                Dim qRemarCom As New SqlCommand(sSQL, Cnn)
-                qRemarCom.CommandTimeout = 0
-                qRemarCom.ExecuteNonQuery()
+                Dim cmd As New SqlCommand(sSQL, Cnn)
+                cmd.CommandTimeout = 0
+                cmd.ExecuteNonQuery()
 
                 thWF.ProgressBar1.Value = 100
                 thWF.sqlProgress = True
@@ -713,11 +712,11 @@ Public Class FrmDB
             ' Both bounds are inclusive and are sent as yyyy/MM/dd text, which the server
             ' converts. A timeout of 0 lets large deletes finish.
             sSQL = "Delete from tblTransaction Where TrDate >=  @DateFrom AND TrDate <= @DateTo"
-            Dim qRemarCom As New SqlCommand(sSQL, Cnn)
-            qRemarCom.Parameters.AddWithValue("@DateFrom", Format(cboDateFrom.Value, "yyyy/MM/dd"))
-            qRemarCom.Parameters.AddWithValue("@DateTo", Format(cboDateTo.Value, "yyyy/MM/dd"))
-            qRemarCom.CommandTimeout = 0
-            Dim result As Long = qRemarCom.ExecuteNonQuery()
+            Dim cmd As New SqlCommand(sSQL, Cnn)
+            cmd.Parameters.AddWithValue("@DateFrom", Format(cboDateFrom.Value, "yyyy/MM/dd"))
+            cmd.Parameters.AddWithValue("@DateTo", Format(cboDateTo.Value, "yyyy/MM/dd"))
+            cmd.CommandTimeout = 0
+            Dim result As Long = cmd.ExecuteNonQuery()
 
             If Not thWF Is Nothing Then
                 thWF.ProgressBar1.Value = 100

@@ -418,33 +418,33 @@ Public Class ImportExcel
                         ' Pads to at least two digits, so "5" becomes "05". A longer number such
                         ' as "123" is kept whole, not cut to two.
                         Dim sAccessLv As String = Format(Val(dt.Rows(intI).Item(4).ToString.Replace("'", "")), "00")
-                        Dim sLiftAccessLevel As String = dt.Rows(intI).Item(5).ToString.Replace("'", "")
-                        Dim sStatus As String = dt.Rows(intI).Item(6).ToString.Replace("'", "")
-                        Dim sTitle As String = dt.Rows(intI).Item(7).ToString.Replace("'", "")
-                        Dim sCardDB_11 As String = dt.Rows(intI).Item(8).ToString.Replace("'", "")
-                        Dim sAlarmCard As Integer
+                        Dim sCompany As String = dt.Rows(intI).Item(5).ToString.Replace("'", "")
+                        Dim sNRIC As String = dt.Rows(intI).Item(6).ToString.Replace("'", "")
+                        Dim sRemark As String = dt.Rows(intI).Item(7).ToString.Replace("'", "")
+                        Dim sEmail As String = dt.Rows(intI).Item(8).ToString.Replace("'", "")
+                        Dim sStatus As Integer
                         Try
                             ' CBool accepts "True"/"False" or a number, where 0 is False and any
                             ' other number True. A blank cell or other text throws, and the Catch
                             ' then sets 1, so an empty Status cell imports as 1.
                             Dim sTemp As Boolean = CBool(dt.Rows(intI).Item(9).ToString.Replace("'", ""))
                             If sTemp = True Then
-                                sAlarmCard = 1
+                                sStatus = 1
                             Else
-                                sAlarmCard = 0
+                                sStatus = 0
                             End If
                         Catch ex As Exception
-                            sAlarmCard = 1
+                            sStatus = 1
                         End Try
-                        Dim sCardDB_01 As String = Format(Val(dt.Rows(intI).Item(10).ToString.Replace("'", "")), "00")
-                        Dim sUncheck As String
+                        Dim sLiftAccessLevel As String = Format(Val(dt.Rows(intI).Item(10).ToString.Replace("'", "")), "00")
+                        Dim sPinCardNo As String
                         Try
                             ' If the sheet has only 11 columns, Item(11) throws and the Catch
                             ' turns that into "0000". With fewer than 11 columns, Item(10) above
                             ' throws instead, and the whole row is skipped by the row-level Catch.
-                            sUncheck = Format(Val(dt.Rows(intI).Item(11).ToString.Replace("'", "")), "0000")
+                            sPinCardNo = Format(Val(dt.Rows(intI).Item(11).ToString.Replace("'", "")), "0000")
                         Catch ex As Exception
-                            sUncheck = "0000"
+                            sPinCardNo = "0000"
                         End Try
 
                         lblProgress.Text = "Importing card no : " & sCardno
@@ -485,17 +485,17 @@ Public Class ImportExcel
                         ' Formatting a second time gives the same value, since Val of "0000000123"
                         ' is 123 again.
                         cmd.Parameters.AddWithValue("@CardNo", Format(Val(sCardno), "0000000000"))
-                        cmd.Parameters.AddWithValue("@PinCardNo", sUncheck)
+                        cmd.Parameters.AddWithValue("@PinCardNo", sPinCardNo)
                         cmd.Parameters.AddWithValue("@AccessLevel", Format(Val(sAccessLv), "00"))
                         cmd.Parameters.AddWithValue("@Name", sName)
                         cmd.Parameters.AddWithValue("@Region", sRegion)
-                        cmd.Parameters.AddWithValue("@CardDB_01", Format(Val(sCardDB_01), "00"))
-                        cmd.Parameters.AddWithValue("@CardDB_09", sLiftAccessLevel)
-                        cmd.Parameters.AddWithValue("@CardDB_10", sStatus)
-                        cmd.Parameters.AddWithValue("@CardDB_11", sTitle)
+                        cmd.Parameters.AddWithValue("@CardDB_01", Format(Val(sLiftAccessLevel), "00"))
+                        cmd.Parameters.AddWithValue("@CardDB_09", sCompany)
+                        cmd.Parameters.AddWithValue("@CardDB_10", sNRIC)
+                        cmd.Parameters.AddWithValue("@CardDB_11", sRemark)
                         cmd.Parameters.AddWithValue("@DepartmentID", GetDepartmentID(sDepartment))
-                        cmd.Parameters.AddWithValue("@CardDB_07", sCardDB_11)
-                        cmd.Parameters.AddWithValue("@Status", sAlarmCard.ToString)
+                        cmd.Parameters.AddWithValue("@CardDB_07", sEmail)
+                        cmd.Parameters.AddWithValue("@Status", sStatus.ToString)
                         ' A row whose lookup or insert throws is dropped by the empty Catch below
                         ' and not counted, and the loop goes on with the next row. The final
                         ' message reports only rows inserted.
@@ -708,7 +708,7 @@ Public Class ImportExcel
 
         ' The ID defaults to "1", with the Integer converted to a String, when no department
         ' matches or the lookup fails.
-        Dim Found As String = 1
+        Dim DepartmentID As String = 1
         Try
             Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
@@ -721,12 +721,12 @@ Public Class ImportExcel
             dtreader = cmd.ExecuteReader
             If dtreader.Read Then
                 ' If several departments share the description, the first row returned is used.
-                Found = dtreader(0).ToString
+                DepartmentID = dtreader(0).ToString
             End If
             dtreader.Close()
 
             conn.Close()
-            Return Found
+            Return DepartmentID
         Catch ex As Exception
             Return 1
         Finally

@@ -107,19 +107,19 @@ Partial Public Class Preferences
             txtCCTVPort.Focus()
             Exit Sub
         End If
-        Dim intCCTVServer As String
-        intCCTVServer = ""
+        Dim strCCTVServer As String
+        strCCTVServer = ""
         ' Index 0–3 maps to M, N, D, E. With nothing selected (-1) an empty string is stored in
         ' Table39_09.
         Select Case cboCCTVServer.SelectedIndex
             Case 0
-                intCCTVServer = "M"
+                strCCTVServer = "M"
             Case 1
-                intCCTVServer = "N"
+                strCCTVServer = "N"
             Case 2
-                intCCTVServer = "D"
+                strCCTVServer = "D"
             Case 3
-                intCCTVServer = "E"
+                strCCTVServer = "E"
         End Select
 
         ' Flags go into settings as "True"/"False" strings, while the table columns below get
@@ -207,14 +207,12 @@ Partial Public Class Preferences
         Dim objcmd As SqlCommand
 
 
-        Dim constring As String
-        constring = My.Settings.ConnStr.ToString
-        sqlconn = New SqlConnection(constring)
+        sqlconn = New SqlConnection(My.Settings.ConnStr.ToString)
         ' ConnStr was just set from this dialog's fields, so the UPDATE goes to the newly entered
         ' server, not the one saved before.
         sqlconn.Open()
         objcmd = New SqlCommand(str, sqlconn)
-        objcmd.Parameters.AddWithValue("@Table39_09", intCCTVServer)
+        objcmd.Parameters.AddWithValue("@Table39_09", strCCTVServer)
         ' Apostrophes are stripped before storing, so a value typed as a'b is saved as ab.
         objcmd.Parameters.AddWithValue("@Table39_10", txtSMTPServer.Text.Replace("'", ""))
         objcmd.Parameters.AddWithValue("@Table39_11", IIf(chkSMTPAuthentication.Checked = True, "TRUE", "FALSE"))
@@ -545,7 +543,7 @@ Partial Public Class Preferences
         End With
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
+    Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
 
         If Me.StartDate.Value.Date > Me.EndDate.Value.Date Then
             MsgBox("Invalid date . Date From are greater than Date To !", MsgBoxStyle.Information, "System")
@@ -596,20 +594,20 @@ Partial Public Class Preferences
             da.Fill(ds, "RTransaction")
             sqlconn2.Close()
 
-            Dim yearNum As Integer
+            Dim rowIndex As Integer
             Dim TypePointing As String
-            Dim YearNum2 As Integer
-            yearNum = 0
-            YearNum2 = 0
+            Dim exportedCount As Integer
+            rowIndex = 0
+            exportedCount = 0
 
             If File.Exists(strFileDes) Then
                 File.Delete(strFileDes)
             End If
 
             ' Tables(0) below is the same "RTransaction" table, the only one the adapter filled.
-            For yearNum = 0 To ds.Tables("RTransaction").Rows.Count - 1 Step 1
+            For rowIndex = 0 To ds.Tables("RTransaction").Rows.Count - 1 Step 1
                 TypePointing = ""
-                If ds.Tables(0).Rows(yearNum)("TrCode").ToString = "C0" Then
+                If ds.Tables(0).Rows(rowIndex)("TrCode").ToString = "C0" Then
                     TypePointing = "I"
                 Else
                     TypePointing = "O"
@@ -617,12 +615,12 @@ Partial Public Class Preferences
                 ' Output line: UnitNo,I/O,TrDate,TrTime,CardNo,Region. Region comes from a left
                 ' join, so a card missing from CardDB ends the line with an empty field, e.g.
                 ' "1,I,<date>,<time>,1234,".
-                lin = ds.Tables(0).Rows(yearNum)("UnitNo").ToString & ","
+                lin = ds.Tables(0).Rows(rowIndex)("UnitNo").ToString & ","
                 lin = lin & TypePointing & ","
-                lin = lin & ds.Tables(0).Rows(yearNum)("TrDate").ToString & ","
-                lin = lin & ds.Tables(0).Rows(yearNum)("TrTime").ToString & ","
-                lin = lin & ds.Tables(0).Rows(yearNum)("CardNo").ToString & ","
-                lin = lin & ds.Tables(0).Rows(yearNum)("Region").ToString & ""
+                lin = lin & ds.Tables(0).Rows(rowIndex)("TrDate").ToString & ","
+                lin = lin & ds.Tables(0).Rows(rowIndex)("TrTime").ToString & ","
+                lin = lin & ds.Tables(0).Rows(rowIndex)("CardNo").ToString & ","
+                lin = lin & ds.Tables(0).Rows(rowIndex)("Region").ToString & ""
                 ' The file is reopened in append mode for every row, so rows accumulate after the
                 ' delete above.
                 Dim fs = New FileStream(strFileDes, FileMode.Append, FileAccess.Write)
@@ -639,10 +637,10 @@ Partial Public Class Preferences
                     End If
                 End Try
 
-                YearNum2 = YearNum2 + 1
+                exportedCount = exportedCount + 1
             Next
 
-            MsgBox(YearNum2 & " record successfull exported to text file." & Chr(13) & strFileDes)
+            MsgBox(exportedCount & " record successfull exported to text file." & Chr(13) & strFileDes)
 
         Catch ex As Exception
             MsgBox(ex.Message.ToString())

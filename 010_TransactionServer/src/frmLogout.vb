@@ -31,8 +31,7 @@ Public Class FrmLogout
                 Exit Sub
             End If
 
-            Dim blnLogin As Boolean = CheckLogin(txtID.Text, txtPassword.Text)
-            If blnLogin = True Then
+            If CheckLogin(txtID.Text, txtPassword.Text) Then
                 parentForm.CloseApp()
             Else
                 MsgBox("Invalid User ,Please Try Again.")
@@ -86,8 +85,7 @@ Public Class FrmLogout
                     Exit Sub
                 End If
 
-                Dim blnLogin As Boolean = CheckLogin(txtID.Text, txtPassword.Text)
-                If blnLogin = True Then
+                If CheckLogin(txtID.Text, txtPassword.Text) Then
                     parentForm.CloseApp()
                 Else
                     MsgBox("Invalid User ,Please Try Again.")
