@@ -67,7 +67,7 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     IAudioPlayerActiveXEvents_SinkHelper helper = (IAudioPlayerActiveXEvents_SinkHelper) this.m_aEventSinkHelpers[i];
@@ -98,7 +98,7 @@ namespace VideoOS.RemoteViewer.AudioPlayerActiveXSmartClient
         {
             lock (this)
             {
-                int count = this.m_aEventSinkHelpers.Count;
+                int count = (this.m_aEventSinkHelpers == null) ? 0 : this.m_aEventSinkHelpers.Count;
                 for (int i = 0; i < count; i++)
                 {
                     IAudioPlayerActiveXEvents_SinkHelper helper = (IAudioPlayerActiveXEvents_SinkHelper) this.m_aEventSinkHelpers[i];
