@@ -387,9 +387,9 @@ namespace Neurotec.Biometrics
 		/// <returns>An NFTemplate object.</returns>
 		public static NFTemplate FromHandle(IntPtr handle)
 		{
-			// Defaults to ownsHandle = true, so the native template is freed when this object is
-			// disposed, despite what the summary says.
-			return FromHandle(handle, true);
+			// Defaults to ownsHandle = false, so the native template is not freed when this object
+			// is disposed, as the summary says.
+			return FromHandle(handle, false);
 		}
 
 		/// <summary>
