@@ -10,6 +10,8 @@ namespace Neurotec.Images
 	{
 		private bool isWrapped;
 
+		private int wrapperCount;
+
 		private NImage wrappedImage;
 
 		private object wrappedPixels;
@@ -1228,6 +1230,7 @@ namespace Neurotec.Images
 			{
 				// This marks the source so that its IsOwned reports true for as long as this view
 				// exists.
+				wrappedImage.wrapperCount++;
 				wrappedImage.isWrapped = true;
 			}
 			this.wrappedPixels = wrappedPixels;
@@ -1256,7 +1259,9 @@ namespace Neurotec.Images
 		{
 			if (disposing && (wrappedImage != null))
 			{
-				wrappedImage.isWrapped = false;
+				wrappedImage.wrapperCount--;
+				wrappedImage.isWrapped = wrappedImage.wrapperCount > 0;
+				wrappedImage = null;
 			}
 			// The pinned array's GCHandle is freed on both the dispose and the finalizer path,
 			// because the pin would otherwise hold the array in place forever. wrappedPixels is
@@ -1273,8 +1278,8 @@ namespace Neurotec.Images
 		}
 
 		/// <summary>
-		/// This is true from the moment a part wrapper is built over this image until that wrapper
-		/// is disposed.
+		/// This is true from the moment a part wrapper is built over this image until every such
+		/// wrapper is disposed.
 		/// </summary>
 		protected override bool IsOwned
 		{

@@ -142,6 +142,7 @@ public class ImageTests : IDisposable
 				NImage.Copy(white, 0, 0, 1, 1, part, 1, 0);
 			}
 			Assert.Equal(255, pixels[2 * 4 + 3]);
+			NImage.GetWrapper(image, 0, 0, 2, 2).Dispose();
 			Assert.Throws<InvalidOperationException>(() => image.Dispose());
 			part.Dispose();
 		}
