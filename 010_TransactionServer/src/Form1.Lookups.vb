@@ -149,19 +149,22 @@ Partial Public Class Form1
                     conn.Close()
 
                     Dim conn1 As New SqlConnection(My.Settings.FVMSConnStr.ToString)
-                    conn1.Open()
+                    Try
+                        conn1.Open()
 
-                    ' Val strips leading zeros, so "0000012345" is looked up as '12345'. Only a
-                    ' visitor not yet checked out matches.
-                    Dim cmd As New SqlCommand("select VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' AND CheckOutDateTime is null", conn1)
+                        ' Val strips leading zeros, so "0000012345" is looked up as '12345'. Only a
+                        ' visitor not yet checked out matches.
+                        Dim cmd As New SqlCommand("select VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' AND CheckOutDateTime is null", conn1)
 
-                    drAlarm = cmd.ExecuteReader
-                    If drAlarm.Read() Then
-                        CardName = drAlarm("VisitorName").ToString
-                    Else
-                        CardName = ""
-                    End If
-                    conn1.Close()
+                        drAlarm = cmd.ExecuteReader
+                        If drAlarm.Read() Then
+                            CardName = drAlarm("VisitorName").ToString
+                        Else
+                            CardName = ""
+                        End If
+                    Finally
+                        conn1.Close()
+                    End Try
                 Else
 
                     Dim cmdAlarm1 As New SqlCommand("Select NAME from VisitorDetails WHere CardNo = @CardNo", conn)
@@ -365,19 +368,22 @@ Partial Public Class Form1
                 If My.Settings.FVMSEnable Then
                     conn.Close()
                     Dim conn1 As New SqlConnection(My.Settings.FVMSConnStr.ToString)
-                    conn1.Open()
+                    Try
+                        conn1.Open()
 
-                    ' Unlike GetCardName, a checked-out visitor also counts here. The newest row
-                    ' by ID decides.
-                    Dim cmd As New SqlCommand("select Top 1 VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' order by ID desc", conn1)
+                        ' Unlike GetCardName, a checked-out visitor also counts here. The newest row
+                        ' by ID decides.
+                        Dim cmd As New SqlCommand("select Top 1 VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' order by ID desc", conn1)
 
-                    drAlarm = cmd.ExecuteReader
-                    If drAlarm.Read() Then
-                        CardType = "1"
-                    Else
-                        CardType = "0"
-                    End If
-                    conn1.Close()
+                        drAlarm = cmd.ExecuteReader
+                        If drAlarm.Read() Then
+                            CardType = "1"
+                        Else
+                            CardType = "0"
+                        End If
+                    Finally
+                        conn1.Close()
+                    End Try
 
                 Else
 
@@ -444,10 +450,10 @@ Partial Public Class Form1
 
     Private Function CheckWebStatus() As Boolean
         Dim PWebStatus As String
+        Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Try
 
             PWebStatus = ""
-            Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
             Dim cmdSQL As New SqlCommand("SELECT * FROM tblGlobalUtility", conn)
             Dim dr As SqlDataReader = cmdSQL.ExecuteReader
@@ -474,6 +480,8 @@ Partial Public Class Form1
 
         Catch ex As Exception
             Return False
+        Finally
+            conn.Close()
         End Try
     End Function
     Private Sub TimerCheckDB_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerCheckDB.Tick
@@ -543,27 +551,32 @@ Partial Public Class Form1
         ' A relative Data Source resolves against the process's current directory, not the
         ' executable's folder.
         Dim oleConn As New OleDb.OleDbConnection(("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=sampledata.mdb"))
-        oleConn.Open()
+        Try
+            oleConn.Open()
 
 
-        ' DISTINCT makes each negative number update once. iCount below counts distinct numbers,
-        ' not rows changed.
-        Dim strSQL As String = "SELECT DISTINCT CARDNO FROM tblTransactionUnknown WHERE (CardNo LIKE '-%')"
+            ' DISTINCT makes each negative number update once. iCount below counts distinct numbers,
+            ' not rows changed.
+            Dim strSQL As String = "SELECT DISTINCT CARDNO FROM tblTransactionUnknown WHERE (CardNo LIKE '-%')"
 
-        Dim da As New OleDb.OleDbDataAdapter(strSQL, oleConn)
-        Dim ds As New DataSet
-        da.Fill(ds, "Card")
+            Dim da As New OleDb.OleDbDataAdapter(strSQL, oleConn)
+            Dim ds As New DataSet
+            da.Fill(ds, "Card")
 
-        Dim iCount As Integer = 0
-        For i As Long = 0 To ds.Tables("Card").Rows.Count - 1
-            If ds.Tables("Card").Rows(i)("CardNo").ToString <> "-0000000001" Then
-                UpdateNegativeCard2(ds.Tables("Card").Rows(i)("CardNo"))
-                iCount = iCount + 1
-            End If
-        Next
+            Dim iCount As Integer = 0
+            For i As Long = 0 To ds.Tables("Card").Rows.Count - 1
+                If ds.Tables("Card").Rows(i)("CardNo").ToString <> "-0000000001" Then
+                    UpdateNegativeCard2(ds.Tables("Card").Rows(i)("CardNo"))
+                    iCount = iCount + 1
+                End If
+            Next
 
-        MsgBox(iCount & " record updated.", MsgBoxStyle.Information, "HotFix CardNo")
-        oleConn.Close()
+            MsgBox(iCount & " record updated.", MsgBoxStyle.Information, "HotFix CardNo")
+        Catch ex As Exception
+            MsgBox(ex.Message.ToString)
+        Finally
+            oleConn.Close()
+        End Try
 
     End Sub
 
@@ -580,14 +593,17 @@ Partial Public Class Form1
 
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
 
-        conn.Open()
+        Try
+            conn.Open()
 
-        Dim cmd As New SqlCommand(strSQL, conn)
-        cmd.Parameters.AddWithValue("@CardNo", acardno)
+            Dim cmd As New SqlCommand(strSQL, conn)
+            cmd.Parameters.AddWithValue("@CardNo", acardno)
 
-        cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
 
         Return True
 
@@ -607,14 +623,17 @@ Partial Public Class Form1
 
         Dim conn As New OleDb.OleDbConnection(("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=sampledata.mdb"))
 
-        conn.Open()
+        Try
+            conn.Open()
 
-        Dim cmd As New OleDb.OleDbCommand(strSQL, conn)
-        cmd.Parameters.AddWithValue("?", acardno)
+            Dim cmd As New OleDb.OleDbCommand(strSQL, conn)
+            cmd.Parameters.AddWithValue("?", acardno)
 
-        cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
 
-        conn.Close()
+        Finally
+            conn.Close()
+        End Try
 
         Return True
 
@@ -622,9 +641,9 @@ Partial Public Class Form1
 
     Private Sub ShowRecordCountToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowRecordCountToolStripMenuItem.Click
         Dim IRecordCount As Integer
+        Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Try
 
-            Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
             Dim cmd As New SqlCommand("SELECT Count(*) FROM  tblTransaction", conn)
             Dim dr As SqlDataReader = cmd.ExecuteReader()
@@ -640,6 +659,8 @@ Partial Public Class Form1
 
         Catch ex As Exception
             MsgBox("Check Record Count : " & ex.Message.ToString, MsgBoxStyle.Exclamation, "System")
+        Finally
+            conn.Close()
         End Try
     End Sub
 
