@@ -15,10 +15,11 @@ Partial Public Class Form1
         ' The timer stays off for the whole pass and is turned back on after the Try, even after
         ' an error. The next pass therefore starts a full interval after this one ends.
         TimerGT.Enabled = False
+        Dim cnGTRoute As SqlConnection = Nothing
         Try
             ' Any other GTMode value skips the patrol pass but keeps the timer running.
             If My.Settings.GTMode = "Yes" Or My.Settings.GTMode = "True" Then
-                Dim cnGTRoute As New SqlConnection(My.Settings.ConnStr.ToString)
+                cnGTRoute = New SqlConnection(My.Settings.ConnStr.ToString)
                 cnGTRoute.Open() 'open connection
                 'get gt route
                 Dim da_GTRoute As New SqlDataAdapter("Select * from GTRoute Inner Join GTTimeSchedule ON GTRoute.SchID = GTTimeSchedule.SchID Where GTRoute.Status='True'", cnGTRoute)
@@ -52,7 +53,7 @@ Partial Public Class Form1
                                         'select transaction for this controller 
                                         Dim StrSql As String = ""
                                         StrSql = "SELECT ID ,TrDate, TrTime,TrDate+' '+TrTime as TrDateTime, CardNo, UnitNo, [Transaction], TrCode, TrController, TrName, IsAlarm, IsAcknowledged, Type, TrCamTag, TransacReason,TrCurrentPtr, TrFilename, TrPlateNo FROM tblTransaction "
-                                        StrSql = StrSql & " Where TrDate >= @FromDate AND TrDate <= @ToDate AND TrTime >=@FromTime AND TrTime <=@ToTime"
+                                        StrSql = StrSql & " Where TrDate >= @FromDate AND TrDate <= @ToDate AND TrDate+' '+TrTime >= @FromDate+' '+@FromTime AND TrDate+' '+TrTime <= @ToDate+' '+@ToTime"
                                         StrSql = StrSql & " AND TrController =@Controller"
                                         'get all assign card
                                         Dim mycardTag As String = ""
@@ -92,9 +93,9 @@ Partial Public Class Form1
                                             CardFound = True
                                             ' TrDateTime is the date and time strings joined with
                                             ' a space, and it is stored as the arrival time.
-                                            mytime = drd.Item("TrDateTime")
-                                            mycardName = drd.Item("TrName")
-                                            mycardNo = drd.Item("CardNo")
+                                            mytime = drd.Item("TrDateTime").ToString
+                                            mycardName = drd.Item("TrName").ToString
+                                            mycardNo = drd.Item("CardNo").ToString
                                         Else
                                             CardFound = False
                                         End If
@@ -193,6 +194,8 @@ Partial Public Class Form1
             ' One error ends the pass for all remaining routes and checkpoints, and they are
             ' retried on the next tick.
             SystemLog("TIMER GT : " & ex.Message.ToString)
+        Finally
+            If cnGTRoute IsNot Nothing Then cnGTRoute.Close()
         End Try
         TimerGT.Enabled = True
     End Sub

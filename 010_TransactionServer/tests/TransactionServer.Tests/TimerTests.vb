@@ -37,12 +37,18 @@ Public Class TimerTests
         app.Sql("INSERT INTO CardDB(CardNo, NAME) VALUES ('0000000777', 'Guard Lee')")
         Dim tap As Date = begin.AddMinutes(2)
         app.Sql("INSERT INTO tblTransaction(TrDate, TrTime, CardNo, TrController, TrName, TrCode) VALUES (@p0, @p1, '0000000777', 'Patrol Door', 'Guard Lee', 'C0')", tap.ToString("yyyy/MM/dd"), tap.ToString("HH:mm:00"))
+        ' Route 8's grace period runs past midnight (the clock is past 23:00), and its tap has no name.
+        app.Sql("INSERT INTO GTTimeSchedule(SchID, StartTime1, EndTime1, StartTime2, EndTime2, StartTime3, EndTime3, StartTime4, EndTime4, StartTime5, EndTime5, StartTime6, EndTime6, StartTime7, EndTime7, GracePeriod) " &
+                "VALUES (2, @p0, @p1, @p0, @p1, @p0, @p1, @p0, @p1, @p0, @p1, @p0, @p1, @p0, @p1, 120)", begin.ToString("HH:mm"), begin.AddMinutes(10).ToString("HH:mm"))
+        app.Sql("INSERT INTO GTRoute(RouteID, SchID, Status, CardNo1, CardNo2, CardNo3, CP1, CPMin1) VALUES (8, 2, 'True', '0000000888', '', '', 'Patrol Door', 5)")
+        app.Sql("INSERT INTO tblTransaction(TrDate, TrTime, CardNo, TrController, TrCode) VALUES (@p0, @p1, '0000000888', 'Patrol Door', 'C0')", tap.ToString("yyyy/MM/dd"), tap.ToString("HH:mm:00"))
 
-        Assert.True(AppHost.WaitUntil(Function() CInt(app.Sql("SELECT COUNT(*) FROM GTAlarmTransaction")) = 4))
+        Assert.True(AppHost.WaitUntil(Function() CInt(app.Sql("SELECT COUNT(*) FROM GTAlarmTransaction")) = 7))
+        Assert.Equal({"01", "Patrol Door", "Valid Entry", "0000000888", ""}, app.Rows("SELECT Location, [CheckPoint], Status, CardNo, Name FROM GTRouteProcess WHERE RouteID = 8").Rows(0).ItemArray.Select(Function(v) v.ToString()).ToArray())
         Dim process As DataTable = app.Rows("SELECT Location, [CheckPoint], Status, CardNo, Name FROM GTRouteProcess WHERE RouteID = 7 ORDER BY Location")
         Assert.Equal({"01", "Patrol Door", "Valid Entry", "0000000777", "Guard Lee"}, process.Rows(0).ItemArray.Select(Function(v) v.ToString()).ToArray())
         Assert.Equal({"02", "Patrol Door", "Absent"}, process.Rows(1).ItemArray.Take(3).Select(Function(v) v.ToString()).ToArray())
-        Assert.Equal({"Tour Start", "Valid Entry", "Absent", "Tour End"}, app.Rows("SELECT Status FROM GTAlarmTransaction ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
+        Assert.Equal({"Tour Start", "Valid Entry", "Absent", "Tour End"}, app.Rows("SELECT Status FROM GTAlarmTransaction WHERE RouteID = '7' ORDER BY ID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToArray())
     End Sub
 
     ' FVMS off: a visitor card's exit at a door of the visitor group sends the delete packet
