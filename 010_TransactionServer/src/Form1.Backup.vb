@@ -198,6 +198,7 @@ Partial Public Class Form1
                 ' reply is also what servers return when the folder already exists.
                 Try
                     Response = DirectCast(makeDir.GetResponse, FtpWebResponse)
+                    Response.Close()
                 Catch ex As Exception
                     If Not ex.Message = "The remote server returned an error: (550) File unavailable (e.g., file not found, no access)." Then
                         retVal = False
