@@ -16,9 +16,9 @@ Public Class FrmBackup
     Const _BACKUPFILE As String = "c:\DataDB.bak"
     Const _DATABASE As String = "DataDB"
 
-    Private Sub FrmBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Control.CheckForIllegalCrossThreadCalls = False
+    Private Delegate Sub PercentCompleteHandler(ByVal Message As String, ByVal Percent As Integer)
 
+    Private Sub FrmBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
         Dim _arrValueList() As String
         Dim _conn As String
@@ -118,16 +118,18 @@ Public Class FrmBackup
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        If BackgroundWorker1.IsBusy Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         PB1.Visible = True
-        BackgroundWorker1.RunWorkerAsync()
+        BackgroundWorker1.RunWorkerAsync(txtLocation.Text)
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Application.DoEvents()
+        Dim _location As String = CStr(e.Argument)
         Try
-            If Not Directory.Exists(txtLocation.Text) Then
-                Directory.CreateDirectory(txtLocation.Text)
+            If Not Directory.Exists(_location) Then
+                Directory.CreateDirectory(_location)
             End If
 
             ' Connects with the saved DAS settings, not the text boxes. Edits on the form take
@@ -137,7 +139,7 @@ Public Class FrmBackup
             With oBackup
                 ' The file name comes from the saved setting, not txtFileName, joined to the typed
                 ' folder with "\". A folder such as "C:\" therefore gives "C:\\name".
-                .Files = txtLocation.Text & "\" & My.Settings.BackupFileName
+                .Files = _location & "\" & My.Settings.BackupFileName
                 .Database = _DATABASE
                 ' Initialize = True overwrites any backup sets already in the file instead of
                 ' appending.
@@ -152,20 +154,27 @@ Public Class FrmBackup
 
             oSQLServer.DisConnect()
 
-            MessageBox.Show("Backup Completed Sucessfully", "Message", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            e.Result = "Backup Completed Sucessfully"
         Catch ex As Exception
             ' Also runs when Connect itself failed.
             oSQLServer.DisConnect()
-            PB1.Visible = False
-            MessageBox.Show(ex.Message.ToString, "Message", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            e.Result = ex.Message.ToString
         End Try
     End Sub
 
     Private Sub BackgroundWorker1_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorker1.RunWorkerCompleted
         Me.Cursor = Cursors.Default
+        PB1.Visible = False
+        If e.Error Is Nothing Then
+            MessageBox.Show(CStr(e.Result), "Message", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
     End Sub
 
     Private Sub oBackup_PercentComplete1(ByVal Message As String, ByVal Percent As Integer) Handles oBackup.PercentComplete
+        If Me.InvokeRequired Then
+            Me.Invoke(New PercentCompleteHandler(AddressOf oBackup_PercentComplete1), Message, Percent)
+            Exit Sub
+        End If
         With PB1
             If Percent = 100 Then
                 .Value = 0
