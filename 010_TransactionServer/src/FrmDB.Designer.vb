@@ -269,7 +269,7 @@ Partial Class FrmDB
         'cboMinute
         '
         Me.cboMinute.FormattingEnabled = True
-        Me.cboMinute.Items.AddRange(New Object() {"00", "05", "02", "03", "04", "05", "06", "07", "08", "09", "10", "11", "12", "13", "15"})
+        Me.cboMinute.Items.AddRange(New Object() {"00", "01", "02", "03", "04", "05", "06", "07", "08", "09", "10", "11", "12", "13", "14", "15"})
         Me.cboMinute.Location = New System.Drawing.Point(404, 21)
         Me.cboMinute.Name = "cboMinute"
         Me.cboMinute.Size = New System.Drawing.Size(43, 21)
