@@ -333,13 +333,13 @@ Partial Class ImportExcel
         'OpenlstFile
         '
         Me.OpenlstFile.DefaultExt = "*.xls"
-        Me.OpenlstFile.Filter = "Excel File (*.xls) | All Files (*.*) ||"
+        Me.OpenlstFile.Filter = "Excel File (*.xls)|*.xls|All Files (*.*)|*.*"
         Me.OpenlstFile.Title = "Choose an Excel File"
         '
         'OpenDBFile
         '
         Me.OpenDBFile.DefaultExt = "*.xls"
-        Me.OpenDBFile.Filter = "Excel File (*.xls) | All Files (*.*) ||"
+        Me.OpenDBFile.Filter = "Excel File (*.xls)|*.xls|All Files (*.*)|*.*"
         Me.OpenDBFile.Title = "Choose an Excel File"
         '
         'lblProgress
