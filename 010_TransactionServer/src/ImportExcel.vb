@@ -208,6 +208,7 @@ Public Class ImportExcel
                 ' string is simply opened again.
                 Try
                     excelConnection.Open()
+                    excelConnection.Close()
                 Catch ex As Exception
                     If strExt.ToUpper = ".XLSX" Then
                         connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFileLo & ";Extended Properties=""Excel 8.0;HDR=YES;IMEX=1"""
@@ -234,7 +235,11 @@ Public Class ImportExcel
                 Dim cmdAccess As New OleDb.OleDbCommand("SELECT * FROM [" & strSheetName & "$]", excelConnection)
                 Dim odAccess As New OleDb.OleDbDataAdapter(cmdAccess)
 
-                odAccess.Fill(ds)
+                Try
+                    odAccess.Fill(ds)
+                Finally
+                    excelConnection.Close()
+                End Try
                 pbImport.Value += 1
                 Application.DoEvents()
                 DataGridView_ImportData.DataSource = ds.Tables(0)
@@ -284,6 +289,7 @@ Public Class ImportExcel
                 (connectionString)
                 Try
                     excelConnection.Open()
+                    excelConnection.Close()
                 Catch ex As Exception
                     If strExt.ToUpper = ".XLSX" Then
                         connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strFileLo & ";Extended Properties=""Excel 8.0;HDR=YES;IMEX=1"""
@@ -306,7 +312,11 @@ Public Class ImportExcel
                 Dim cmdAccess As New OleDb.OleDbCommand("SELECT * FROM [" & strSheetName & "$]", excelConnection)
                 Dim odAccess As New OleDb.OleDbDataAdapter(cmdAccess)
 
-                odAccess.Fill(ds)
+                Try
+                    odAccess.Fill(ds)
+                Finally
+                    excelConnection.Close()
+                End Try
                 pbImport.Value += 1
                 Application.DoEvents()
                 DataGridView_ImportDataDepartment.DataSource = ds.Tables(0)
@@ -364,8 +374,8 @@ Public Class ImportExcel
         dsImport = New DataSet
         Dim strMac As String = Nothing
         conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
-        conn.Open()
         Try
+            conn.Open()
             pbImport.Visible = True
             pbImport.Maximum = 5
             pbImport.Value = 0
@@ -379,7 +389,8 @@ Public Class ImportExcel
             dt = ds.Tables(0)
             ' A table with no columns or no rows is reported as the wrong file format.
             If dt.Columns.Count <= 0 Or dt.Rows.Count <= 0 Then
-                pbImport.Visible = True
+                pbImport.Visible = False
+                lblProgress.Visible = False
                 pbImport.Value = 0
                 Application.DoEvents()
                 MsgBox("Warning.!!" & vbNewLine & "Invalid file format, please check the import file format [or] select a correct file.!", MsgBoxStyle.Exclamation, Application.ProductName)
@@ -525,6 +536,8 @@ Public Class ImportExcel
             lblProgress.Visible = False
             lblProgress.Text = ""
             MsgBox("Error.!!" & vbNewLine & ex.Message.ToString & vbNewLine & vbNewLine & "Error on: 'frmImportExcelData.ImportCardInfo'.", MsgBoxStyle.Critical, Application.ProductName)
+        Finally
+            conn.Close()
         End Try
 
     End Sub
@@ -545,7 +558,8 @@ Public Class ImportExcel
             Dim dt As Data.DataTable = New DataTable
             dt = ds.Tables(0)
             If dt.Columns.Count <= 0 Or dt.Rows.Count <= 0 Then
-                pbImport.Visible = True
+                pbImport.Visible = False
+                lblProgress.Visible = False
                 pbImport.Value = 0
                 Application.DoEvents()
                 MsgBox("Warning.!!" & vbNewLine & "Invalid file format, please check the import file format [or] select a correct file.!", MsgBoxStyle.Exclamation, Application.ProductName)
@@ -601,8 +615,8 @@ Public Class ImportExcel
     Function CheckCardNo(ByVal CardNo As String) As Boolean
 
         Dim Found As Boolean = False
+        Dim conn As SqlClient.SqlConnection = Nothing
         Try
-            Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
 
@@ -622,21 +636,21 @@ Public Class ImportExcel
         Catch ex As Exception
             Return False
         Finally
-
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
     Function CheckDepartment(ByVal Department As String) As Boolean
 
         Dim Found As Boolean = False
+        Dim conn As SqlClient.SqlConnection = Nothing
+        Dim dtreader As SqlClient.SqlDataReader = Nothing
         Try
-            Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
 
             Dim sSQL As String = "Select DepartmentDescription from Departmenttbl Where DepartmentDescription=@Department"
             Dim cmd As New SqlClient.SqlCommand(sSQL, conn)
             cmd.Parameters.AddWithValue("@Department", Department)
-            Dim dtreader As SqlClient.SqlDataReader
             dtreader = cmd.ExecuteReader
             If dtreader.Read Then
                 Found = True
@@ -661,15 +675,16 @@ Public Class ImportExcel
         Catch ex As Exception
             Return False
         Finally
-
+            If dtreader IsNot Nothing Then dtreader.Close()
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
     Function UpdateDepartment(ByVal DepartmentCode As String, ByVal Department As String) As Boolean
 
         Dim Found As Boolean = False
+        Dim conn As SqlClient.SqlConnection = Nothing
         Try
-            Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
 
@@ -700,7 +715,7 @@ Public Class ImportExcel
         Catch ex As Exception
             Return False
         Finally
-
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
@@ -709,8 +724,8 @@ Public Class ImportExcel
         ' The ID defaults to "1", with the Integer converted to a String, when no department
         ' matches or the lookup fails.
         Dim DepartmentID As String = 1
+        Dim conn As SqlClient.SqlConnection = Nothing
         Try
-            Dim conn As SqlClient.SqlConnection
             conn = New SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
             conn.Open()
 
@@ -730,7 +745,7 @@ Public Class ImportExcel
         Catch ex As Exception
             Return 1
         Finally
-
+            If conn IsNot Nothing Then conn.Close()
         End Try
     End Function
 
@@ -771,6 +786,7 @@ Public Class ImportExcel
         End If
     End Sub
     Sub SaveSampleCardData()
+        Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
 
         Try
             Dim strAddHTML As String = SaveFileDialog_Sample.FileName
@@ -815,7 +831,7 @@ Public Class ImportExcel
             lpDataRow(11) = "0000"
             DataSet.Tables(0).Rows.Add(lpDataRow)
 
-            Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = New Microsoft.Office.Interop.Excel.ApplicationClass()
+            excelApp = New Microsoft.Office.Interop.Excel.ApplicationClass()
 
             Dim lpExcelBook As Microsoft.Office.Interop.Excel.Workbook = excelApp.Workbooks.Add()
             Dim lpSheet As Microsoft.Office.Interop.Excel.Worksheet = lpExcelBook.ActiveSheet()
@@ -843,8 +859,8 @@ Public Class ImportExcel
                 Next
                 pbImport.Value += 1
             Next
-            lpSheet.Range("A1:K1").Font.Color = System.Drawing.ColorTranslator.ToOle(Color.White)
-            lpSheet.Range("A1:K1").Interior.Color = RGB(128, 128, 255)
+            lpSheet.Range("A1:L1").Font.Color = System.Drawing.ColorTranslator.ToOle(Color.White)
+            lpSheet.Range("A1:L1").Interior.Color = RGB(128, 128, 255)
             lpSheet.Columns.AutoFit()
             Dim filename As String = strAddHTML
             Dim isFileAllowed As Boolean = False
@@ -869,15 +885,15 @@ Public Class ImportExcel
 
             lpSheet = Nothing
             ' This only drops the references held here.
-            excelApp = Nothing
             lpExcelBook = Nothing
 
             'Close the Excel process used to build the file
             Try
-                Shell("Taskkill /f /im excel.exe")
+                excelApp.Quit()
             Catch ex As Exception
 
             End Try
+            excelApp = Nothing
 
             If MsgBox("Sample Card Data file format has been saved successfully in " & vbNewLine & "'" & filename & "'. Do you wish to open it now?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, Application.ProductName) = MsgBoxResult.Yes Then
                 Try
@@ -901,6 +917,12 @@ Public Class ImportExcel
             pbImport.Value = 0
             pbImport.Visible = False
             Application.DoEvents()
+            If excelApp IsNot Nothing Then
+                Try
+                    excelApp.Quit()
+                Catch
+                End Try
+            End If
             If ex.Message.ToString.IndexOf("Another process is running ! ") <> -1 Then
                 MsgBox("Warning.!!" & vbNewLine & "Excel file already open, please close it and try again.!", MsgBoxStyle.Exclamation, Application.ProductName)
                 Exit Sub
@@ -909,6 +931,7 @@ Public Class ImportExcel
         End Try
     End Sub
     Sub SaveSampleDepartmentData()
+        Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
 
         Try
             Dim strAddHTML As String = SaveFileDialog_Sample.FileName
@@ -933,7 +956,7 @@ Public Class ImportExcel
             lpDataRow(2) = "New Department"
             DataSet.Tables(0).Rows.Add(lpDataRow)
 
-            Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = New Microsoft.Office.Interop.Excel.ApplicationClass()
+            excelApp = New Microsoft.Office.Interop.Excel.ApplicationClass()
 
             Dim lpExcelBook As Microsoft.Office.Interop.Excel.Workbook = excelApp.Workbooks.Add()
             Dim lpSheet As Microsoft.Office.Interop.Excel.Worksheet = lpExcelBook.ActiveSheet()
@@ -977,15 +1000,15 @@ Public Class ImportExcel
                                , , , , , Microsoft.Office.Interop.Excel.XlSaveAsAccessMode.xlNoChange)
 
             lpSheet = Nothing
-            excelApp = Nothing
             lpExcelBook = Nothing
 
             'Close the Excel process used to build the file
             Try
-                Shell("Taskkill /f /im excel.exe")
+                excelApp.Quit()
             Catch ex As Exception
 
             End Try
+            excelApp = Nothing
 
             If MsgBox("Sample Department Data file format has been saved successfully in " & vbNewLine & "'" & filename & "'. Do you wish to open it now?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, Application.ProductName) = MsgBoxResult.Yes Then
                 Try
@@ -1007,6 +1030,12 @@ Public Class ImportExcel
             pbImport.Value = 0
             pbImport.Visible = False
             Application.DoEvents()
+            If excelApp IsNot Nothing Then
+                Try
+                    excelApp.Quit()
+                Catch
+                End Try
+            End If
             If ex.Message.ToString.IndexOf("Another process is running ! ") <> -1 Then
                 MsgBox("Warning.!!" & vbNewLine & "Excel file already open, please close it and try again.!", MsgBoxStyle.Exclamation, Application.ProductName)
                 Exit Sub

@@ -17,6 +17,9 @@ namespace Microsoft.Office.Interop.Excel
 
         // The cells of the active sheet of the newest workbook.
         public Range Cells { get { return Workbooks.Last.ActiveSheet.Cells; } }
+
+        // No Excel process runs beside this one, so there is nothing to end.
+        public void Quit() { }
     }
 
     public class Workbooks
