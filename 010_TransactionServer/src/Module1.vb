@@ -156,6 +156,7 @@ Module Module1
 
     Public Sub SystemLog(ByVal textToAdd As String)
         'Writing to log file
+        Dim aFile As System.IO.FileStream = Nothing
         Try
 
             If (System.IO.Directory.Exists(App_Path() + "SystemLog")) Then
@@ -165,7 +166,7 @@ Module Module1
 
 
             ' One file per calendar day; Append creates the file when it does not exist yet.
-            Dim aFile As New System.IO.FileStream(App_Path() + "SystemLog\" + Now().ToString("yyyyMMdd") + ".Log", IO.FileMode.Append, IO.FileAccess.Write)
+            aFile = New System.IO.FileStream(App_Path() + "SystemLog\" + Now().ToString("yyyyMMdd") + ".Log", IO.FileMode.Append, IO.FileAccess.Write)
             Dim aWriter As New System.IO.StreamWriter(aFile)
 
             aWriter.WriteLine(DateTime.Now.ToString("dd-MMM-yyyy HH:mm:ss") + " " + textToAdd)
@@ -174,7 +175,10 @@ Module Module1
             ' Any exception is discarded so that a logging failure never stops the caller.
             aWriter.Close()
         Catch ex As Exception
-
+            Try
+                If aFile IsNot Nothing Then aFile.Close()
+            Catch
+            End Try
         End Try
 
         
@@ -182,13 +186,14 @@ Module Module1
 
     Public Sub DebugLog(ByVal textToAdd As String)
         'Writing to log file
+        Dim aFile As System.IO.FileStream = Nothing
         Try
             If (System.IO.Directory.Exists(App_Path() + "DebugLog")) Then
             Else
                 System.IO.Directory.CreateDirectory(App_Path() + "DebugLog")
             End If
 
-            Dim aFile As New System.IO.FileStream(App_Path() + "DebugLog\" + Now().ToString("yyyyMMdd") + ".Log", System.IO.FileMode.Append, System.IO.FileAccess.Write)
+            aFile = New System.IO.FileStream(App_Path() + "DebugLog\" + Now().ToString("yyyyMMdd") + ".Log", System.IO.FileMode.Append, System.IO.FileAccess.Write)
             Dim aWriter As New System.IO.StreamWriter(aFile)
 
             aWriter.WriteLine(DateTime.Now.ToString("dd-MMM-yyyy HH:mm:ss") + " " + textToAdd)
@@ -196,12 +201,16 @@ Module Module1
             aWriter.Flush()
             aWriter.Close()
         Catch ex As Exception
-
+            Try
+                If aFile IsNot Nothing Then aFile.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
 
     Public Sub InOutLog(ByVal textToAdd As String)
+        Dim aFile As System.IO.FileStream = Nothing
         Try
 
             If (System.IO.Directory.Exists(App_Path() + "EventLog")) Then
@@ -209,7 +218,7 @@ Module Module1
                 System.IO.Directory.CreateDirectory(App_Path() + "EventLog")
             End If
 
-            Dim aFile As New System.IO.FileStream(App_Path() + "EventLog\" + Now().ToString("yyyyMMdd") + ".Log", IO.FileMode.Append, IO.FileAccess.Write)
+            aFile = New System.IO.FileStream(App_Path() + "EventLog\" + Now().ToString("yyyyMMdd") + ".Log", IO.FileMode.Append, IO.FileAccess.Write)
             Dim aWriter As New System.IO.StreamWriter(aFile)
 
             ' Unlike SystemLog and DebugLog, no timestamp is added; the caller supplies the whole
@@ -218,13 +227,17 @@ Module Module1
             aWriter.Flush()
             aWriter.Close()
         Catch ex As Exception
-
+            Try
+                If aFile IsNot Nothing Then aFile.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
 
     Public Sub AttLog(ByVal textToAdd As String, ByVal aDate As String)
         'Writing to log file
+        Dim aFile As System.IO.FileStream = Nothing
         Try
 
             'Get the log location from Technical Settings
@@ -243,14 +256,17 @@ Module Module1
 
             ' The setting is joined to the file name with no separator, so it must end with a
             ' backslash; aDate becomes the file name.
-            Dim aFile As New System.IO.FileStream(aLogLocation + aDate + ".txt", System.IO.FileMode.Append, System.IO.FileAccess.Write)
+            aFile = New System.IO.FileStream(aLogLocation + aDate + ".txt", System.IO.FileMode.Append, System.IO.FileAccess.Write)
             Dim aWriter As New System.IO.StreamWriter(aFile)
 
             aWriter.WriteLine(textToAdd)
             aWriter.Flush()
             aWriter.Close()
         Catch ex As Exception
-
+            Try
+                If aFile IsNot Nothing Then aFile.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
@@ -284,7 +300,10 @@ Module Module1
             aWriter.Flush()
             aWriter.Close()
         Catch ex As Exception
-
+            Try
+                aFile.Close()
+            Catch
+            End Try
         End Try
 
     End Sub
