@@ -43,11 +43,11 @@ Public Class FrmLogout
     End Sub
 
     Public Function CheckLogin(ByVal ID As String, ByVal pass As String) As Boolean
+        Dim MyConnect As System.Data.SqlClient.SqlConnection = Nothing
+        Dim MyReader1 As System.Data.SqlClient.SqlDataReader = Nothing
         Try
             CheckLogin = False
             Dim MySqlCmd As System.Data.SqlClient.SqlCommand
-            Dim MyConnect As System.Data.SqlClient.SqlConnection
-            Dim MyReader1 As System.Data.SqlClient.SqlDataReader
             MyConnect = New System.Data.SqlClient.SqlConnection(My.Settings.ConnStr.ToString)
             MyConnect.Open()
 
@@ -66,6 +66,9 @@ Public Class FrmLogout
             Return CheckLogin
         Catch ex As Exception
             Return False
+        Finally
+            If MyReader1 IsNot Nothing Then MyReader1.Close()
+            If MyConnect IsNot Nothing Then MyConnect.Close()
         End Try
     End Function
 
