@@ -86,11 +86,11 @@ Partial Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Only the first row of Table39 is read. If there is no row, blnSendSMS stays Nothing and no
+    ''' Only the first row of Table39 is read. If there is no row, strSendSMS stays Nothing and no
     ''' message is sent.
     ''' </summary>
     Public Sub SendSMS(ByVal TrCode As String, ByVal TagName As String, ByVal CardNo As String, ByVal EventDesc As String, ByVal TrDate As String, ByVal TrTime As String)
-        Dim blnSendSMS As String
+        Dim strSendSMS As String
         Dim Conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Dim comNo, ServiceCenter, PinNo, MobileNo1, MobileNo2, MobileNo3, MobileNo4, MobileNo5, Content As String
 
@@ -101,7 +101,7 @@ Partial Public Class Form1
             Dim dr As SqlDataReader
             dr = cmd.ExecuteReader
             If dr.Read Then
-                blnSendSMS = dr.Item("Table39_24").ToString
+                strSendSMS = dr.Item("Table39_24").ToString
                 comNo = dr.Item("Table39_23").ToString
                 ServiceCenter = dr.Item("Table39_20").ToString
                 PinNo = dr.Item("Table39_22").ToString
@@ -123,7 +123,7 @@ Partial Public Class Form1
             ' Alerts go out only for today's events. TrDate must match this text exactly, and the
             ' "/" in the format is the current culture's date separator.
             If TrDate = Format(Now(), "yyyy/MM/dd").ToString Then
-                If blnSendSMS = "TRUE" Then
+                If strSendSMS = "TRUE" Then
                     If Trim(MobileNo1) <> "" Then
                         SendSMSQuick(comNo, PinNo, ServiceCenter, MobileNo1, Content)
                         ' Nothing waits for the modem, so these pauses space out the port reopen
@@ -173,7 +173,7 @@ Partial Public Class Form1
         Dim Conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Dim Email1, Email2, Email3, Email4, Email5 As String
         Dim SMTPServer, SMTPPort, SMTPSender, SMTPPassword As String
-        Dim strHTML, blnSendEmail, Str As String
+        Dim strHTML, strSendEmail, strSmtpAuth As String
         Try
             Conn.Open()
             Dim cmd As New SqlCommand("Select * from Table39", Conn)
@@ -182,8 +182,8 @@ Partial Public Class Form1
             If dr.Read Then
                 SMTPServer = dr.Item(9).ToString
                 SMTPPort = dr.Item(30).ToString
-                Str = dr.Item(10).ToString
-                blnSendEmail = dr.Item(13).ToString
+                strSmtpAuth = dr.Item(10).ToString
+                strSendEmail = dr.Item(13).ToString
                 SMTPSender = dr.Item(11).ToString
                 SMTPPassword = dr.Item(12).ToString
                 Try
@@ -204,7 +204,7 @@ Partial Public Class Form1
 
             If TrDate = Format(Now(), "yyyy/MM/dd").ToString Then
 
-                If blnSendEmail = "TRUE" Then
+                If strSendEmail = "TRUE" Then
                     Dim mail As New System.Net.Mail.MailMessage
                     mail.From = New System.Net.Mail.MailAddress(SMTPSender)
                     ' Blank address fields are skipped, and the message goes to the remaining
@@ -338,7 +338,7 @@ Partial Public Class Form1
     End Function
 
     Public Function GetIOOutputName(ByVal Controller As String, ByVal PointNo As String) As String
-        Dim tmp As String = ""
+        Dim OutputName As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Try
             conn.Open()
@@ -349,13 +349,13 @@ Partial Public Class Form1
             Dim dr As SqlDataReader
             dr = cmd.ExecuteReader
             If dr.Read Then
-                tmp = dr.Item("OutputName").ToString
+                OutputName = dr.Item("OutputName").ToString
             End If
             dr.Close()
             ' A missing or blank name falls back to the controller and raw point, for example "C1
             ' (3)". Errors return the same fallback.
-            If tmp.ToString.Trim = "" Then tmp = Controller & " (" & PointNo & ")"
-            Return tmp
+            If OutputName.Trim = "" Then OutputName = Controller & " (" & PointNo & ")"
+            Return OutputName
         Catch ex As Exception
             Return Controller & " (" & PointNo & ")"
         Finally
@@ -365,7 +365,7 @@ Partial Public Class Form1
     End Function
 
     Public Function GetIOInputName(ByVal Controller As String, ByVal PointNo As String) As String
-        Dim tmp As String = ""
+        Dim InputName As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Try
             conn.Open()
@@ -375,11 +375,11 @@ Partial Public Class Form1
             Dim dr As SqlDataReader
             dr = cmd.ExecuteReader
             If dr.Read Then
-                tmp = dr.Item("InputName").ToString
+                InputName = dr.Item("InputName").ToString
             End If
             dr.Close()
-            If tmp.ToString.Trim = "" Then tmp = Controller & " (" & PointNo & ")"
-            Return tmp
+            If InputName.Trim = "" Then InputName = Controller & " (" & PointNo & ")"
+            Return InputName
         Catch ex As Exception
             Return Controller & " (" & PointNo & ")"
         Finally
@@ -393,7 +393,7 @@ Partial Public Class Form1
     ''' error all give "".
     ''' </summary>
     Public Function GetStaffNoByCard(ByVal CardNo As String) As String
-        Dim tmp As String = ""
+        Dim StaffNo As String = ""
         Dim conn As New SqlConnection(My.Settings.ConnStr.ToString)
         Try
             conn.Open()
@@ -402,11 +402,11 @@ Partial Public Class Form1
             Dim dr As SqlDataReader
             dr = cmd.ExecuteReader
             If dr.Read Then
-                tmp = dr.Item("Region").ToString
+                StaffNo = dr.Item("Region").ToString
             End If
             dr.Close()
-            If tmp.ToString.Trim = "" Then tmp = ""
-            Return tmp
+            If StaffNo.Trim = "" Then StaffNo = ""
+            Return StaffNo
         Catch ex As Exception
             Return ""
         Finally

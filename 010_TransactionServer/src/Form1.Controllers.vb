@@ -267,7 +267,7 @@ Partial Public Class Form1
 
             Dim adp1 As New SqlDataAdapter("SELECT Controller.TagName, Controller.Controller_01, Controller.Controller_02, Controller.Controller_09 FROM Controller INNER JOIN Table42 ON Controller.TagName = Table42.Table42_01", cnn)
             Dim CardNo As String
-            Dim CardNo1 As Integer
+            Dim CardNo32 As Integer
             adp1.Fill(ds, "Controller")
 
             For i = 0 To ds.Tables("CardToDelete").Rows.Count - 1
@@ -300,15 +300,15 @@ Partial Public Class Form1
                         ' a signed value. For example, 3000000000 becomes -1294967296, which has
                         ' the same four bytes, so the controller receives the same bit pattern.
                         If Val(CardNo) > 2147483647 Then
-                            Dim temp As Int64 = Val(CardNo)
-                            CardNo1 = BitConverter.ToInt32(BitConverter.GetBytes(temp), 0)
+                            Dim CardNo64 As Int64 = Val(CardNo)
+                            CardNo32 = BitConverter.ToInt32(BitConverter.GetBytes(CardNo64), 0)
                         Else
-                            CardNo1 = Val(CardNo)
+                            CardNo32 = Val(CardNo)
                         End If
 
                         If My.MySettings.Default.AutoDeleteVisitorCard = True Then
 
-                            If JSendDeleteVisitorCard(ControllerIP, ControllerDoorID, CardNo1, DefaultMsg) = False Then
+                            If JSendDeleteVisitorCard(ControllerIP, ControllerDoorID, CardNo32, DefaultMsg) = False Then
                             Else
                                 CheckDeletedVCard = True
                             End If

@@ -56,18 +56,18 @@ Partial Public Class Form1
                                         StrSql = StrSql & " Where TrDate >= @FromDate AND TrDate <= @ToDate AND TrDate+' '+TrTime >= @FromDate+' '+@FromTime AND TrDate+' '+TrTime <= @ToDate+' '+@ToTime"
                                         StrSql = StrSql & " AND TrController =@Controller"
                                         'get all assign card
-                                        Dim mycardTag As String = ""
+                                        Dim mycardParams As String = ""
                                         ' CardNo1 is always matched. CardNo2 and CardNo3 join the
                                         ' list only when set, so a blank card cannot match taps
                                         ' that have an empty CardNo.
-                                        mycardTag = mycardTag & "@CardNo1"
+                                        mycardParams = mycardParams & "@CardNo1"
                                         If ds_GTRoute.Tables(0).Rows(i).Item("CardNo2").ToString <> "" Then
-                                            mycardTag = mycardTag & ",@CardNo2"
+                                            mycardParams = mycardParams & ",@CardNo2"
                                         End If
                                         If ds_GTRoute.Tables(0).Rows(i).Item("CardNo3").ToString <> "" Then
-                                            mycardTag = mycardTag & ",@CardNo3"
+                                            mycardParams = mycardParams & ",@CardNo3"
                                         End If
-                                        StrSql = StrSql & " AND CardNo In (" & mycardTag & ")"
+                                        StrSql = StrSql & " AND CardNo In (" & mycardParams & ")"
 
                                         Dim mycardName As String
                                         Dim mycardNo As String
@@ -327,7 +327,7 @@ Partial Public Class Form1
         Try
             cnRouteProcess.Open()
 
-            Dim s As String = ""
+            Dim StrInsert As String = ""
             Dim sParams As New List(Of SqlParameter)
             Dim GracePeriod As Integer = 0
             'get gt route
@@ -382,29 +382,29 @@ Partial Public Class Form1
                     CP = "CP" & k
                     CPMin = "CPMin" & k
                     If ds_GTRoute.Tables(0).Rows(0).Item(CP) <> "" Then
-                        s = s & " INSERT INTO GTRouteProcess(RouteID,TrDate,[Location],[CheckPoint],StartTime,EndTime,RealEndTime,AllowedTravelTime,Status) Values ("
-                        s = s & "" & "@RouteID" & ","
+                        StrInsert = StrInsert & " INSERT INTO GTRouteProcess(RouteID,TrDate,[Location],[CheckPoint],StartTime,EndTime,RealEndTime,AllowedTravelTime,Status) Values ("
+                        StrInsert = StrInsert & "" & "@RouteID" & ","
                         ' TrDate is written with the same "yyyy/MM/dd" format that the lookups
                         ' use. If the two differ, today's rows are not found and are created
                         ' again.
-                        s = s & "'" & Format(Date.Now, "yyyy/MM/dd") & "',"
+                        StrInsert = StrInsert & "'" & Format(Date.Now, "yyyy/MM/dd") & "',"
                         ' Location is the column number k as two digits, so blank CP columns leave
                         ' gaps, for example 01, 02, 05.
-                        s = s & "'" & Format(k, "00") & "',"
-                        s = s & "@CP" & k & ","
+                        StrInsert = StrInsert & "'" & Format(k, "00") & "',"
+                        StrInsert = StrInsert & "@CP" & k & ","
                         sParams.Add(New SqlParameter("@CP" & k, ds_GTRoute.Tables(0).Rows(0).Item(CP).ToString))
                         ' Example with start 08:00, grace 5 and allowed minutes 10 then 15: CP1
                         ' runs 08:00 to 08:10 (real end 08:15), and CP2 runs 08:10 to 08:25 (real
                         ' end 08:30).
-                        s = s & "'" & Format(StartTime, "MM/dd/yyyy hh:mm:ss tt") & "',"
+                        StrInsert = StrInsert & "'" & Format(StartTime, "MM/dd/yyyy hh:mm:ss tt") & "',"
                         ' Val returns 0 for an empty or non-numeric CPMin. That gives a
                         ' zero-length window that ends at its own StartTime.
-                        s = s & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin))), "MM/dd/yyyy hh:mm:ss tt") & "',"
-                        s = s & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin)) + GracePeriod), "MM/dd/yyyy hh:mm:ss tt") & "',"
-                        s = s & "@CPMin" & k & ","
+                        StrInsert = StrInsert & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin))), "MM/dd/yyyy hh:mm:ss tt") & "',"
+                        StrInsert = StrInsert & "'" & Format(StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin)) + GracePeriod), "MM/dd/yyyy hh:mm:ss tt") & "',"
+                        StrInsert = StrInsert & "@CPMin" & k & ","
                         sParams.Add(New SqlParameter("@CPMin" & k, ds_GTRoute.Tables(0).Rows(0).Item(CPMin).ToString))
                         ' An empty Status marks the row as unresolved for TimerGT_Tick.
-                        s = s & "'')"
+                        StrInsert = StrInsert & "'')"
                         'incerase start time 
                         StartTime = StartTime.AddMinutes(Val(ds_GTRoute.Tables(0).Rows(0).Item(CPMin)))
                     End If
@@ -413,15 +413,15 @@ Partial Public Class Form1
                 Try
                     ' When every CP column is blank nothing is inserted, so the route is looked up
                     ' and built again on each pass.
-                    If s <> "" Then
-                        Dim cmdRunGTRoute = New SqlCommand(s, cnRouteProcess)
+                    If StrInsert <> "" Then
+                        Dim cmdRunGTRoute = New SqlCommand(StrInsert, cnRouteProcess)
                         cmdRunGTRoute.Parameters.AddWithValue("@RouteID", routeid)
                         cmdRunGTRoute.Parameters.AddRange(sParams.ToArray)
                         cmdRunGTRoute.ExecuteNonQuery()
                     End If
                 Catch ex As Exception
                     SystemLog("Create Route Process : Exe Sql" & ex.Message.ToString)
-                    SystemLog(s)
+                    SystemLog(StrInsert)
                 End Try
             End If
         Catch ex As Exception

@@ -17,9 +17,9 @@ Partial Public Class Form1
         Dim cmdTrans4 As SqlCommand
         Dim str As String
         Dim strInsertQuery As String
-        Dim strTransaction, strCheckUnitNo, StrControllerName, strTrCode, strTrName As String
+        Dim strTrCode, strCheckUnitNo, StrControllerName, strTransaction, strTrName As String
         Dim strCardType As String
-        Dim TrDate, TrTime, strCurrentPTR As String
+        Dim TrDate, TrTime, strDisplayDate As String
         Dim strCardNo As String
         Dim strstaffno As String
         Dim cmd1 As SqlCommand
@@ -28,11 +28,11 @@ Partial Public Class Form1
             ' A zero month is replaced by the current month and the raw date is logged. Year and
             ' day are kept as received.
             TrDate = aYear & "/" & Format(Date.Now, "MM") & "/" & Format(aDay, "00")
-            strCurrentPtr = aYear & "/" & Format(Date.Now, "MM") & "/" & Format(Val(aDay), "00")
+            strDisplayDate = aYear & "/" & Format(Date.Now, "MM") & "/" & Format(Val(aDay), "00")
             SystemLog("Date Error Converted : " & aYear & "/" & Format(AMonth, "00") & "/" & Format(aDay, "00"))
         Else
             TrDate = aYear & "/" & Format(AMonth, "00") & "/" & Format(aDay, "00")
-            strCurrentPtr = aYear & "/" & Format((Val(AMonth)), "00") & "/" & Format((Val(aDay)), "00")
+            strDisplayDate = aYear & "/" & Format((Val(AMonth)), "00") & "/" & Format((Val(aDay)), "00")
         End If
         '****************** Lookup Time from Hour,Second and Minute ******************************
         TrTime = Format(Val(aHour), "00") & ":" & Format(Val(aMinute), "00") & ":" & Format(Val(aSecond), "00")
@@ -56,21 +56,21 @@ Partial Public Class Form1
 
         strCheckUnitNo = GetUnitNoByIP(ASrcIP, aid)
         ' The code built from Hex(aCode) drives every Select Case below and is stored as TrCode.
-        strTransaction = ManageTransactionCode(Hex(aCode))
-        strTrCode = GetTrTransaction(strTransaction)
+        strTrCode = ManageTransactionCode(Hex(aCode))
+        strTransaction = GetTrTransaction(strTrCode)
         StrControllerName = GetTagNameByIP(ASrcIP, aid)
         ' The card type comes from the number as received, before any temporary-card replacement
         ' below. The record therefore keeps the type of the original number.
         strCardType = GetCardType(strCardNo)
 
-        Select Case strTransaction
+        Select Case strTrCode
             '*********************** Transaction for Door Event ********************************
             Case "C%", "CO"
                 strCardNo.Replace("-", "")
                 ' For door events the event ID is a zone number on this controller, looked up by
                 ' controller name.
                 strTrName = GetAlarmZone(StrControllerName, Val(strCardNo))
-                SystemLog("TrCode = " & strTransaction & " -- TrName = " & strTrName)
+                SystemLog("TrCode = " & strTrCode & " -- TrName = " & strTrName)
                 '********************** Transaction for Output Detail Event ***************************
             Case "D0", "D1", "D2", "D3", "D4", "D5", "D6", "D7", "D8", "D9", "DA", "DB", "DC", "DD"
                 strCardNo.Replace("-", "")
@@ -95,8 +95,8 @@ Partial Public Class Form1
                 End If
         End Select
         '******************** Get Out Button Press for Users want open the door *******************
-        If strTransaction = "C2" Then strTrName = ""
-        Select Case strTransaction
+        If strTrCode = "C2" Then strTrName = ""
+        Select Case strTrCode
             Case "Cd", "C#", "C@", "C5", "C6", "C7", "C8", "C9", "CA", "CB", "CC", "CE", "CF", "CG", "Ck", "Cl", "Cr", "Cs", "Ct", "C[", "C]", "38", "7B"
                 ' These events carry no card, so the card number is stored as "FFFFFFFFFF".
                 strCardNo = "FFFFFFFFFF"
@@ -110,7 +110,7 @@ Partial Public Class Form1
                         Dim strInOutFlag As String = ""
                         ' Only C0 and CI reach the attendance log: C0 is logged as "I" and CI as
                         ' "O".
-                        If strTransaction = "C0" Then
+                        If strTrCode = "C0" Then
                             strInOutFlag = "I"
                         Else
                             strInOutFlag = "O"
@@ -158,8 +158,8 @@ Partial Public Class Form1
                 cmdTrans.Parameters.AddWithValue("@TrTime", TrTime)
                 cmdTrans.Parameters.AddWithValue("@CardNo", strCardNo)
                 cmdTrans.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
-                cmdTrans.Parameters.AddWithValue("@Transaction", strTrCode)
-                cmdTrans.Parameters.AddWithValue("@TrCode", strTransaction)
+                cmdTrans.Parameters.AddWithValue("@Transaction", strTransaction)
+                cmdTrans.Parameters.AddWithValue("@TrCode", strTrCode)
                 cmdTrans.Parameters.AddWithValue("@TrController", StrControllerName)
                 ' Single quotes are removed from the name in every table this method writes to.
                 cmdTrans.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
@@ -206,8 +206,8 @@ Partial Public Class Form1
                     cmdLive.Parameters.AddWithValue("@TrTime", TrTime)
                     cmdLive.Parameters.AddWithValue("@CardNo", strCardNo)
                     cmdLive.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
-                    cmdLive.Parameters.AddWithValue("@Transaction", strTrCode)
-                    cmdLive.Parameters.AddWithValue("@TrCode", strTransaction)
+                    cmdLive.Parameters.AddWithValue("@Transaction", strTransaction)
+                    cmdLive.Parameters.AddWithValue("@TrCode", strTrCode)
                     cmdLive.Parameters.AddWithValue("@TrController", StrControllerName)
                     cmdLive.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
                     cmdLive.Parameters.AddWithValue("@Type", Val(strCardType))
@@ -233,7 +233,7 @@ Partial Public Class Form1
             ' CheckGroupDeleteController is true, and only while DisableDeleteVisitorCard is off.
             If CheckGroupDeleteController(StrControllerName) Then
 
-                If strTransaction = "CI" Or strTransaction = "Ci" Then
+                If strTrCode = "CI" Or strTrCode = "Ci" Then
 
                     If My.Settings.DisableDeleteVisitorCard = False Then
                         If strCardType = "1" Then
@@ -253,8 +253,8 @@ Partial Public Class Form1
                             cmdTrans4.Parameters.AddWithValue("@TrTime", TrTime)
                             cmdTrans4.Parameters.AddWithValue("@CardNo", strCardNo)
                             cmdTrans4.Parameters.AddWithValue("@UnitNo", strCheckUnitNo)
-                            cmdTrans4.Parameters.AddWithValue("@Transaction", strTrCode)
-                            cmdTrans4.Parameters.AddWithValue("@TrCode", strTransaction)
+                            cmdTrans4.Parameters.AddWithValue("@Transaction", strTransaction)
+                            cmdTrans4.Parameters.AddWithValue("@TrCode", strTrCode)
                             cmdTrans4.Parameters.AddWithValue("@TrController", StrControllerName)
                             cmdTrans4.Parameters.AddWithValue("@TrName", strTrName.Replace("'", ""))
                             cmdTrans4.Parameters.AddWithValue("@Type", Val(strCardType))
@@ -275,7 +275,7 @@ Partial Public Class Form1
                 ListView1.Items.RemoveAt(ListView1.Items.Count - 1)
             End If
             ListView1.BeginUpdate()
-            Dim ListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, strCheckUnitNo, StrControllerName, strCardNo, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
+            Dim ListItem As New ListViewItem(New String() {strDisplayDate & " " & TrTime, strCheckUnitNo, StrControllerName, strCardNo, strTrName, strTransaction}, -1, Color.Empty, Color.White, Nothing)
             ListView1.Items.AddRange(New ListViewItem() {ListItem})
             ListView1.EndUpdate()
             If CCTVStatus Then
@@ -284,10 +284,10 @@ Partial Public Class Form1
                     ' The CCTV line uses the server's current clock, not the event's date and
                     ' time. Its fields are auid, IP, controller, year, month, day, hour, minute,
                     ' second, card, code and transaction name.
-                    StrCCTV = auid & "," & ASrcIP & "," & StrControllerName & "," & Format(Date.Now, "yyyy").ToString & "," & Format(Date.Now, "MM").ToString & "," & Format(Date.Now, "dd").ToString & "," & Format(Date.Now, "HH").ToString & "," & Format(Date.Now, "mm").ToString & "," & Format(Date.Now, "ss").ToString & "," & strCardNo & "," & strTransaction & "," & strTrCode
+                    StrCCTV = auid & "," & ASrcIP & "," & StrControllerName & "," & Format(Date.Now, "yyyy").ToString & "," & Format(Date.Now, "MM").ToString & "," & Format(Date.Now, "dd").ToString & "," & Format(Date.Now, "HH").ToString & "," & Format(Date.Now, "mm").ToString & "," & Format(Date.Now, "ss").ToString & "," & strCardNo & "," & strTrCode & "," & strTransaction
                     SystemLog("CCTV : " & StrCCTV)
                     SendData(StrCCTV)
-                    Dim CCTVListItem As New ListViewItem(New String() {strCurrentPTR & " " & TrTime, "CCTV", StrControllerName, strCardNo, strTrName, strTrCode}, -1, Color.Empty, Color.White, Nothing)
+                    Dim CCTVListItem As New ListViewItem(New String() {strDisplayDate & " " & TrTime, "CCTV", StrControllerName, strCardNo, strTrName, strTransaction}, -1, Color.Empty, Color.White, Nothing)
                     ListView1.Items.AddRange(New ListViewItem() {CCTVListItem})
                     ListView1.EndUpdate()
 
@@ -298,11 +298,11 @@ Partial Public Class Form1
             End If
             ' Alerts are sent only after the saves and the list update finish without an uncaught
             ' error.
-            If CheckEmail(strTransaction) Then
-                SendEmail(strTransaction, StrControllerName, strCardNo, strTrCode, TrDate, TrTime)
+            If CheckEmail(strTrCode) Then
+                SendEmail(strTrCode, StrControllerName, strCardNo, strTransaction, TrDate, TrTime)
             End If
-            If CheckSMS(strTransaction) Then
-                SendSMS(strTransaction, StrControllerName, strCardNo, strTrCode, TrDate, TrTime)
+            If CheckSMS(strTrCode) Then
+                SendSMS(strTrCode, StrControllerName, strCardNo, strTransaction, TrDate, TrTime)
             End If
         Catch ex As Exception
             SystemLog("SaveTrans : " & ex.Message.ToString)
