@@ -21,7 +21,6 @@ Public Class FrmBackup
     Private Sub FrmBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
         Dim _arrValueList() As String
-        Dim _conn As String
 
         ' Replaces the designer's minute list with the full 00 to 59 range, so a saved minute such
         ' as "37" can be shown.
@@ -31,12 +30,10 @@ Public Class FrmBackup
         Next
         cboMinute.SelectedIndex = 0
 
-        _conn = My.Settings.ConnStr.ToString
-
         ' ConnStr must hold server=, uid= and pwd= as its first three ';'-separated parts, in that
         ' order. Fewer parts throw here. The prefixes are removed by case-sensitive Replace, so
         ' "server=.\SQLEXPRESS;uid=sa;pwd=x" fills the boxes with ".\SQLEXPRESS", "sa" and "x".
-        _arrValueList = _conn.Split(";")
+        _arrValueList = My.Settings.ConnStr.ToString.Split(";")
         Me.txtInstance2.Text = _arrValueList(0).ToString.Replace("server=", "")
         Me.txtLoginID2.Text = _arrValueList(1).ToString.Replace("uid=", "")
         Me.txtLoginPass2.Text = _arrValueList(2).ToString.Replace("pwd=", "")

@@ -745,8 +745,7 @@ Public Class FrmDB
     ''' step.
     ''' </summary>
     Public Function GetSQLInfo() As String
-        Dim rStr As String = ""
-        rStr = "SELECT d.server_name, d.sversion_name, d.edition, max_db_size_in_gb = CASE" & _
+        Return "SELECT d.server_name, d.sversion_name, d.edition, max_db_size_in_gb = CASE" & _
                   " WHEN engine_edition = 4  " & _
                   " THEN" & _
                "     CASE" & _
@@ -764,6 +763,5 @@ Public Class FrmDB
               " , server_name = SERVERPROPERTY('ServerName')" & _
               " FROM (SELECT ver = @@VERSION) v" & _
               " ) d "
-        Return rStr
     End Function
 End Class

@@ -177,9 +177,7 @@ Public Class ImportExcel
     Sub LoadCardData()
         Try
             OpenFileDialog_Import.Title = "Open"
-            Dim strAddressRoot As String = Nothing
-            strAddressRoot = My.Computer.FileSystem.SpecialDirectories.Desktop
-            OpenFileDialog_Import.InitialDirectory = strAddressRoot
+            OpenFileDialog_Import.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.Desktop
             If OpenFileDialog_Import.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 pbImport.Visible = True
                 pbImport.Maximum = 6
@@ -268,9 +266,7 @@ Public Class ImportExcel
     Sub LoadDepartmentData()
         Try
             OpenFileDialog_Import.Title = "Open"
-            Dim strAddressRoot As String = Nothing
-            strAddressRoot = My.Computer.FileSystem.SpecialDirectories.Desktop
-            OpenFileDialog_Import.InitialDirectory = strAddressRoot
+            OpenFileDialog_Import.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.Desktop
             If OpenFileDialog_Import.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 pbImport.Visible = True
                 pbImport.Maximum = 6
@@ -438,8 +434,8 @@ Public Class ImportExcel
                             ' CBool accepts "True"/"False" or a number, where 0 is False and any
                             ' other number True. A blank cell or other text throws, and the Catch
                             ' then sets 1, so an empty Status cell imports as 1.
-                            Dim sTemp As Boolean = CBool(dt.Rows(intI).Item(9).ToString.Replace("'", ""))
-                            If sTemp = True Then
+                            Dim blnStatus As Boolean = CBool(dt.Rows(intI).Item(9).ToString.Replace("'", ""))
+                            If blnStatus = True Then
                                 sStatus = 1
                             Else
                                 sStatus = 0
@@ -751,7 +747,6 @@ Public Class ImportExcel
 
     Private Sub lnklbl_sample_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnklbl_sample.LinkClicked
         SaveFileDialog_Sample.Title = "Save"
-        Dim strAddressRoot As String = Nothing
         Dim excelVersion As String = Nothing
         excelVersion = iCheck_Excel_Version_Installed()
         If excelVersion Is Nothing Then excelVersion = ""
@@ -772,8 +767,7 @@ Public Class ImportExcel
             Exit Sub
         End If
 
-        strAddressRoot = My.Computer.FileSystem.SpecialDirectories.Desktop
-        SaveFileDialog_Sample.InitialDirectory = strAddressRoot
+        SaveFileDialog_Sample.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.Desktop
         If lvVersion = 2003 Then
             SaveFileDialog_Sample.Filter = "Excel Documents (*.xls) | *.xls"
         ElseIf lvVersion = 2007 Then
@@ -789,7 +783,7 @@ Public Class ImportExcel
         Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
 
         Try
-            Dim strAddHTML As String = SaveFileDialog_Sample.FileName
+            Dim filename As String = SaveFileDialog_Sample.FileName
             pbImport.Visible = True
             Application.DoEvents()
             pbImport.Maximum = 5
@@ -862,7 +856,6 @@ Public Class ImportExcel
             lpSheet.Range("A1:L1").Font.Color = System.Drawing.ColorTranslator.ToOle(Color.White)
             lpSheet.Range("A1:L1").Interior.Color = RGB(128, 128, 255)
             lpSheet.Columns.AutoFit()
-            Dim filename As String = strAddHTML
             Dim isFileAllowed As Boolean = False
 
             'Check if the target file can be written
@@ -934,7 +927,7 @@ Public Class ImportExcel
         Dim excelApp As Microsoft.Office.Interop.Excel.ApplicationClass = Nothing
 
         Try
-            Dim strAddHTML As String = SaveFileDialog_Sample.FileName
+            Dim filename As String = SaveFileDialog_Sample.FileName
             pbImport.Visible = True
             Application.DoEvents()
             pbImport.Maximum = 5
@@ -983,7 +976,6 @@ Public Class ImportExcel
             lpSheet.Range("A1:C1").Font.Color = System.Drawing.ColorTranslator.ToOle(Color.White)
             lpSheet.Range("A1:C1").Interior.Color = RGB(128, 128, 255)
             lpSheet.Columns.AutoFit()
-            Dim filename As String = strAddHTML
             Dim isFileAllowed As Boolean = False
 
             'Check if the target file can be written
@@ -1049,7 +1041,6 @@ Public Class ImportExcel
         Dim lpKey As Microsoft.Win32.RegistryKey = Nothing
         'Default subkey
         Dim SubKey As String = String.Empty
-        Dim SubKeyValue As String = String.Empty
 
         Dim lpRegCheck As String = "[8-9]$"
 
@@ -1066,9 +1057,7 @@ Public Class ImportExcel
             If lpKey Is Nothing Then
                 Return Nothing
             Else
-                SubKeyValue = lpKey.GetValue(SubKey)
-
-                Return SubKeyValue
+                Return lpKey.GetValue(SubKey)
             End If
 
         Catch ex As Exception
@@ -1080,7 +1069,6 @@ Public Class ImportExcel
     End Function
     Private Sub LinkLabel1_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         SaveFileDialog_Sample.Title = "Save"
-        Dim strAddressRoot As String = Nothing
         Dim excelVersion As String = Nothing
         excelVersion = iCheck_Excel_Version_Installed()
         If excelVersion Is Nothing Then excelVersion = ""
@@ -1096,8 +1084,7 @@ Public Class ImportExcel
             Exit Sub
         End If
 
-        strAddressRoot = My.Computer.FileSystem.SpecialDirectories.Desktop
-        SaveFileDialog_Sample.InitialDirectory = strAddressRoot
+        SaveFileDialog_Sample.InitialDirectory = My.Computer.FileSystem.SpecialDirectories.Desktop
         If lvVersion = 2003 Then
             SaveFileDialog_Sample.Filter = "Excel Documents (*.xls) | *.xls"
         ElseIf lvVersion = 2007 Then

@@ -130,14 +130,14 @@ Partial Public Class Preferences
             My.Settings.GTMode = "False"
         End If
 
-        Dim connstrTMP2 As String
-        connstrTMP2 = ""
-        connstrTMP2 = connstrTMP2 & "server=" & Me.cboInstances.Text & ";"
-        connstrTMP2 = connstrTMP2 & "uid=" & Me.txtLoginID2.Text & ";"
-        connstrTMP2 = connstrTMP2 & "pwd=" & Me.txtLoginPass2.Text & ";"
-        connstrTMP2 = connstrTMP2 & "database=DataDB"
+        Dim connstrDataDB As String
+        connstrDataDB = ""
+        connstrDataDB = connstrDataDB & "server=" & Me.cboInstances.Text & ";"
+        connstrDataDB = connstrDataDB & "uid=" & Me.txtLoginID2.Text & ";"
+        connstrDataDB = connstrDataDB & "pwd=" & Me.txtLoginPass2.Text & ";"
+        connstrDataDB = connstrDataDB & "database=DataDB"
 
-        My.Settings.ConnStr = connstrTMP2
+        My.Settings.ConnStr = connstrDataDB
 
         Dim connstrFVMS As String
         connstrFVMS = ""
@@ -553,8 +553,6 @@ Partial Public Class Preferences
         btnExport.Enabled = False
         Me.Cursor = Cursors.WaitCursor
 
-        Dim CSCONN2 As String
-        CSCONN2 = ""
         Dim SQLSTR2 As String = ""
         Dim sqlconn2 As SqlConnection
         Dim ds As DataSet
@@ -584,9 +582,8 @@ Partial Public Class Preferences
         ' Only rows with TrCode C0, CI, CO or C1 are exported.
         SQLSTR2 = SQLSTR2 & " AND TrCode In ('C0','CI','CO','C1') ORDER BY TrDateTime"
 
-        CSCONN2 = My.Settings.ConnStr.ToString
 
-        sqlconn2 = New SqlConnection(CSCONN2)
+        sqlconn2 = New SqlConnection(My.Settings.ConnStr.ToString)
         Try
             sqlconn2.Open()
             da = New SqlDataAdapter(SQLSTR2, sqlconn2)
@@ -595,7 +592,7 @@ Partial Public Class Preferences
             sqlconn2.Close()
 
             Dim rowIndex As Integer
-            Dim TypePointing As String
+            Dim InOut As String
             Dim exportedCount As Integer
             rowIndex = 0
             exportedCount = 0
@@ -606,17 +603,17 @@ Partial Public Class Preferences
 
             ' Tables(0) below is the same "RTransaction" table, the only one the adapter filled.
             For rowIndex = 0 To ds.Tables("RTransaction").Rows.Count - 1 Step 1
-                TypePointing = ""
+                InOut = ""
                 If ds.Tables(0).Rows(rowIndex)("TrCode").ToString = "C0" Then
-                    TypePointing = "I"
+                    InOut = "I"
                 Else
-                    TypePointing = "O"
+                    InOut = "O"
                 End If
                 ' Output line: UnitNo,I/O,TrDate,TrTime,CardNo,Region. Region comes from a left
                 ' join, so a card missing from CardDB ends the line with an empty field, e.g.
                 ' "1,I,<date>,<time>,1234,".
                 lin = ds.Tables(0).Rows(rowIndex)("UnitNo").ToString & ","
-                lin = lin & TypePointing & ","
+                lin = lin & InOut & ","
                 lin = lin & ds.Tables(0).Rows(rowIndex)("TrDate").ToString & ","
                 lin = lin & ds.Tables(0).Rows(rowIndex)("TrTime").ToString & ","
                 lin = lin & ds.Tables(0).Rows(rowIndex)("CardNo").ToString & ","
