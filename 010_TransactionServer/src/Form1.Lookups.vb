@@ -94,17 +94,17 @@ Partial Public Class Form1
 
         Try
             conn.Open()
-            Dim cmdAlarm As New SqlCommand("Select TRANSACTIONS from TrCode WHere Code = @Code", conn)
+            Dim cmdTrCode As New SqlCommand("Select TRANSACTIONS from TrCode WHere Code = @Code", conn)
             ' A Nothing code is sent as "", so it matches rows with an empty Code instead of
             ' failing. The same holds for every If(x, "") parameter here.
-            cmdAlarm.Parameters.AddWithValue("@Code", If(Code, ""))
-            Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
-            If drAlarm.Read() Then
-                TransactionName = drAlarm("TRANSACTIONS").ToString
+            cmdTrCode.Parameters.AddWithValue("@Code", If(Code, ""))
+            Dim drTrCode As SqlDataReader = cmdTrCode.ExecuteReader
+            If drTrCode.Read() Then
+                TransactionName = drTrCode("TRANSACTIONS").ToString
             Else
                 TransactionName = ""
             End If
-            drAlarm.Close()
+            drTrCode.Close()
 
             Return TransactionName
 
@@ -129,17 +129,17 @@ Partial Public Class Form1
 
         Try
             conn.Open()
-            Dim cmdAlarm As New SqlCommand("Select NAME from CardDB WHere CardNo = @CardNo", conn)
-            cmdAlarm.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
-            Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
-            If drAlarm.Read() Then
-                CardName = drAlarm("NAME").ToString
+            Dim cmdCard As New SqlCommand("Select NAME from CardDB WHere CardNo = @CardNo", conn)
+            cmdCard.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
+            Dim drCard As SqlDataReader = cmdCard.ExecuteReader
+            If drCard.Read() Then
+                CardName = drCard("NAME").ToString
             Else
                 foundInCardDB = False
             End If
-            ' The reader must be closed before cmdAlarm1 runs on the same connection, because a
+            ' The reader must be closed before cmdVisitor runs on the same connection, because a
             ' SqlConnection allows only one open reader.
-            drAlarm.Close()
+            drCard.Close()
 
             If Not foundInCardDB Then
                 'change to get visitor system db name
@@ -156,9 +156,9 @@ Partial Public Class Form1
                         ' visitor not yet checked out matches.
                         Dim cmd As New SqlCommand("select VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' AND CheckOutDateTime is null", conn1)
 
-                        drAlarm = cmd.ExecuteReader
-                        If drAlarm.Read() Then
-                            CardName = drAlarm("VisitorName").ToString
+                        drCard = cmd.ExecuteReader
+                        If drCard.Read() Then
+                            CardName = drCard("VisitorName").ToString
                         Else
                             CardName = ""
                         End If
@@ -167,11 +167,11 @@ Partial Public Class Form1
                     End Try
                 Else
 
-                    Dim cmdAlarm1 As New SqlCommand("Select NAME from VisitorDetails WHere CardNo = @CardNo", conn)
-                    cmdAlarm1.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
-                    drAlarm = cmdAlarm1.ExecuteReader
-                    If drAlarm.Read() Then
-                        CardName = drAlarm("NAME").ToString
+                    Dim cmdVisitor As New SqlCommand("Select NAME from VisitorDetails WHere CardNo = @CardNo", conn)
+                    cmdVisitor.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
+                    drCard = cmdVisitor.ExecuteReader
+                    If drCard.Read() Then
+                        CardName = drCard("NAME").ToString
                     Else
                         CardName = ""
                     End If
@@ -179,7 +179,7 @@ Partial Public Class Form1
 
             End If
 
-            drAlarm.Close()
+            drCard.Close()
             Return CardName
 
         Catch ex As Exception
@@ -199,13 +199,13 @@ Partial Public Class Form1
         Try
             conn.Open()
 
-            Dim cmdAlarm As New SqlCommand("Select OriCardNo from tblTempCard WHere TempCardNo = @TempCardNo", conn)
-            cmdAlarm.Parameters.AddWithValue("@TempCardNo", If(CardNo, ""))
-            Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
-            If drAlarm.Read() Then
-                OriginalCardNo = drAlarm("OriCardNo").ToString
+            Dim cmdCard As New SqlCommand("Select OriCardNo from tblTempCard WHere TempCardNo = @TempCardNo", conn)
+            cmdCard.Parameters.AddWithValue("@TempCardNo", If(CardNo, ""))
+            Dim drCard As SqlDataReader = cmdCard.ExecuteReader
+            If drCard.Read() Then
+                OriginalCardNo = drCard("OriCardNo").ToString
             End If
-            drAlarm.Close()
+            drCard.Close()
 
             Return OriginalCardNo
 
@@ -352,17 +352,17 @@ Partial Public Class Form1
 
         Try
             conn.Open()
-            Dim cmdAlarm As New SqlCommand("Select NAME from CardDB WHere CardNo = @CardNo", conn)
-            cmdAlarm.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
-            Dim drAlarm As SqlDataReader = cmdAlarm.ExecuteReader
-            If drAlarm.Read() Then
+            Dim cmdCard As New SqlCommand("Select NAME from CardDB WHere CardNo = @CardNo", conn)
+            cmdCard.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
+            Dim drCard As SqlDataReader = cmdCard.ExecuteReader
+            If drCard.Read() Then
                 ' Result is "0" for a card holder or for an unknown card, "1" for a visitor, and
                 ' "" when any query fails.
                 CardType = "0"
             Else
                 foundInCardDB = False
             End If
-            drAlarm.Close()
+            drCard.Close()
 
             If Not foundInCardDB Then
                 If My.Settings.FVMSEnable Then
@@ -375,8 +375,8 @@ Partial Public Class Form1
                         ' by ID decides.
                         Dim cmd As New SqlCommand("select Top 1 VisitorName from VisitorCheckInOut_View Where CardNo='" & Val(CardNo) & "' order by ID desc", conn1)
 
-                        drAlarm = cmd.ExecuteReader
-                        If drAlarm.Read() Then
+                        drCard = cmd.ExecuteReader
+                        If drCard.Read() Then
                             CardType = "1"
                         Else
                             CardType = "0"
@@ -388,10 +388,10 @@ Partial Public Class Form1
                 Else
 
 
-                    Dim cmdAlarm1 As New SqlCommand("Select NAME from VisitorDetails WHere CardNo = @CardNo", conn)
-                    cmdAlarm1.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
-                    drAlarm = cmdAlarm1.ExecuteReader
-                    If drAlarm.Read() Then
+                    Dim cmdVisitor As New SqlCommand("Select NAME from VisitorDetails WHere CardNo = @CardNo", conn)
+                    cmdVisitor.Parameters.AddWithValue("@CardNo", If(CardNo, ""))
+                    drCard = cmdVisitor.ExecuteReader
+                    If drCard.Read() Then
                         CardType = "1"
                     Else
                         CardType = "0"
@@ -401,7 +401,7 @@ Partial Public Class Form1
             End If
 
 
-            drAlarm.Close()
+            drCard.Close()
             Return CardType
 
         Catch ex As Exception
