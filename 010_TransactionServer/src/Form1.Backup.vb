@@ -116,8 +116,8 @@ Partial Public Class Form1
                 SqlComm.Parameters.AddWithValue("@fn", BackupFilePath)
                 SqlComm.ExecuteNonQuery()
                 If My.Settings.BackupEnableFTP.ToString = True Then
-                    Dim FilePath As New FileInfo(BackupFilePath)
-                    If FTPUploadFile(My.Settings.BackupFTPServer.ToString, afileName, FilePath, New System.Net.NetworkCredential(My.Settings.BackupFTPLoginID.ToString, My.Settings.BackupFTPLoginPass.ToString)) = True Then
+                    Dim BackupFile As New FileInfo(BackupFilePath)
+                    If FTPUploadFile(My.Settings.BackupFTPServer.ToString, afileName, BackupFile, New System.Net.NetworkCredential(My.Settings.BackupFTPLoginID.ToString, My.Settings.BackupFTPLoginPass.ToString)) = True Then
                         SystemLog("FTP Upload Succeeded")
                     Else
                         SystemLog("FTP Upload Failed : " & BackupFilePath)
