@@ -109,9 +109,9 @@ Public Class DBCardAudit
                     CardTZ = CardDb.AccessTimeZone
                 End If
 
-                ' Both sides go through Val, so "01" and "1" match. Text that does not start with
-                ' a number counts as 0.
-                If Val(CardTZ) = Val(ds.Tables("DoorCard").Rows.Item(I).Item("TZNo").ToString) Then
+                ' Both sides go through Val, so "01" and "1" match. A card the controller did not
+                ' return is always abnormal, whatever the database's TZ.
+                If iReturn = 0 AndAlso Val(CardTZ) = Val(ds.Tables("DoorCard").Rows.Item(I).Item("TZNo").ToString) Then
                     'Normal
                     TotalNormal = TotalNormal + 1
 

@@ -132,8 +132,8 @@ Public Class ToolTests
     Public Sub CardAuditComparesTheControllersCards()
         app.Prepare({"Audit Door", "127.0.0.16", "00-0A-00-00-00-16"})
         app.Sql("DELETE FROM AccessNoTmptbl")
-        app.Sql("INSERT INTO AccessNoTmptbl(AccessNoCardDBTmp, AccessControllerTmp, TZNo) VALUES ('01', 'Audit Door', '3'), ('02', 'Audit Door', '4')")
-        app.Sql("INSERT INTO CardDB(CardNo, NAME, AccessLevel) VALUES ('0000000123', 'A', '01'), ('0000000124', 'B', '02'), ('0000000125', 'C', '02')")
+        app.Sql("INSERT INTO AccessNoTmptbl(AccessNoCardDBTmp, AccessControllerTmp, TZNo) VALUES ('01', 'Audit Door', '3'), ('02', 'Audit Door', '4'), ('03', 'Audit Door', '0')")
+        app.Sql("INSERT INTO CardDB(CardNo, NAME, AccessLevel) VALUES ('0000000123', 'A', '01'), ('0000000124', 'B', '02'), ('0000000125', 'C', '02'), ('0000000126', 'D', '03')")
         Dim cards As String = Path.Combine(AppHost.Data, "cards.txt")
         File.WriteAllLines(cards, {"123 3", "124 9"})
         Dim lines As New List(Of String)
@@ -143,10 +143,11 @@ Public Class ToolTests
             Dim audit As DBCardAudit = app.WaitFor(Of DBCardAudit)()
             Assert.Equal("Audit Door", app.Ui(Function() audit.cboController.Text))
             Assert.Empty(app.Press(audit.Button1))
-            Assert.Equal({"0000000123|01|3|3|False", "0000000124|02|4|9|True", "0000000125|02|4|Fail Upload|True"},
+            ' A card the controller doesn't return is abnormal, even where the database's TZ is 0.
+            Assert.Equal({"0000000123|01|3|3|False", "0000000124|02|4|9|True", "0000000125|02|4|Fail Upload|True", "0000000126|03|0|Fail Upload|True"},
                          app.Ui(Function() audit.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", AppHost.Texts(i)) & "|" & (i.ForeColor = Color.Red)).OrderBy(Function(t) t).ToArray()))
             ' lblNormal stands beside "Card Abnormal :", lblAbnormal beside "Card Ok :".
-            Assert.Equal({"3", "2", "1"}, app.Ui(Function() {audit.lbltotalcard.Text, audit.lblNormal.Text, audit.lblAbnormal.Text}))
+            Assert.Equal({"4", "3", "1"}, app.Ui(Function() {audit.lbltotalcard.Text, audit.lblNormal.Text, audit.lblAbnormal.Text}))
             app.Ui(Sub() audit.Close())
             app.Finish(shown)
         Finally
