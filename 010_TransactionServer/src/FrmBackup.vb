@@ -20,7 +20,6 @@ Public Class FrmBackup
 
     Private Sub FrmBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
-        Dim _arrValueList() As String
 
         ' Replaces the designer's minute list with the full 00 to 59 range, so a saved minute such
         ' as "37" can be shown.
@@ -30,13 +29,10 @@ Public Class FrmBackup
         Next
         cboMinute.SelectedIndex = 0
 
-        ' ConnStr must hold server=, uid= and pwd= as its first three ';'-separated parts, in that
-        ' order. Fewer parts throw here. The prefixes are removed by case-sensitive Replace, so
-        ' "server=.\SQLEXPRESS;uid=sa;pwd=x" fills the boxes with ".\SQLEXPRESS", "sa" and "x".
-        _arrValueList = My.Settings.ConnStr.ToString.Split(";")
-        Me.txtInstance2.Text = _arrValueList(0).ToString.Replace("server=", "")
-        Me.txtLoginID2.Text = _arrValueList(1).ToString.Replace("uid=", "")
-        Me.txtLoginPass2.Text = _arrValueList(2).ToString.Replace("pwd=", "")
+        ' The boxes show the DAS settings, which Save writes and the backup uses.
+        Me.txtInstance2.Text = My.Settings.DASInstance
+        Me.txtLoginID2.Text = My.Settings.DASUser
+        Me.txtLoginPass2.Text = My.Settings.DASPass
 
         txtLocation.Text = My.Settings.BackupLocation
         txtFileName.Text = My.Settings.BackupFileName
@@ -257,8 +253,8 @@ Public Class FrmBackup
             Exit Sub
         End If
 
-        ' The instance, login and password go to the DAS settings, which the backup uses. ConnStr,
-        ' which Load reads the boxes from, is not written here.
+        ' The instance, login and password go to the DAS settings, which the backup uses and Load
+        ' reads the boxes from. ConnStr is not written here.
         My.Settings.DASInstance = txtInstance2.Text
         My.Settings.DASUser = txtLoginID2.Text
         My.Settings.DASPass = txtLoginPass2.Text

@@ -169,8 +169,19 @@ Public Class ToolTests
         app.Finish(clicked)
         Assert.True(New FileInfo(Path.Combine(folder, "DataDB")).Length > 0)
         Assert.False(app.Ui(Function() backup.PB1.Visible))
-        app.Ui(Sub() backup.Close())
-        app.Finish(shown)
+        ' Save keeps the login for the backup, and the form opens on it again.
+        Try
+            app.Ui(Sub() backup.txtLoginID2.Text = "backup")
+            app.Press(backup.Button3)
+            app.Finish(shown)
+            shown = app.Begin(Sub() app.Form.BackupToolStripMenuItem.PerformClick())
+            backup = app.WaitFor(Of FrmBackup)()
+            Assert.Equal({"backup", "backup"}, {app.Ui(Function() backup.txtLoginID2.Text), app.Settings.DASUser})
+            app.Ui(Sub() backup.Close())
+            app.Finish(shown)
+        Finally
+            app.ResetSettings()
+        End Try
     End Sub
 
     ' About shows the product's name and version.
