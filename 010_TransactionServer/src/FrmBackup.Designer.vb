@@ -124,7 +124,7 @@ Partial Class FrmBackup
     Me.txtLoginPass2.Name = "txtLoginPass2"
     Me.txtLoginPass2.Size = New System.Drawing.Size(234, 20)
     Me.txtLoginPass2.TabIndex = 2
-    Me.txtLoginPass2.Text = "1234"
+    Me.txtLoginPass2.Text = ""
     Me.txtLoginPass2.UseSystemPasswordChar = True
     '
     'Label8
