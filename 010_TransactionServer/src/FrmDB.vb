@@ -351,8 +351,7 @@ Public Class FrmDB
             ' Restore order: take the database offline, restore it, then bring it back online.
             ' "use master" moves this connection off the target database, and ROLLBACK IMMEDIATE
             ' ends other sessions' open transactions so the restore can get exclusive access. If
-            ' any step throws, the catch skips the later steps, so a failed restore leaves the
-            ' database offline.
+            ' any step throws, the catch skips the later steps and brings the database back online.
             Dim CMD As New SqlCommand("use master ; alter database DataDB set offline with rollback immediate;", cn)
             CMD.ExecuteNonQuery()
 
@@ -370,6 +369,11 @@ Public Class FrmDB
             CMD3.ExecuteNonQuery()
 
         Catch ex As Exception
+            Try
+                Dim CMD4 As New SqlCommand("use master ; alter database DataDB set online with rollback immediate;", cn)
+                CMD4.ExecuteNonQuery()
+            Catch
+            End Try
 
             MsgBox(ex.Message.ToString)
             If Not thWF Is Nothing Then thWF.Close()

@@ -61,11 +61,23 @@ Public Class MaintenanceTests
         Close()
     End Sub
 
-    ' A restore from a file that isn't there is refused with the form's message.
+    ' A restore from a file that isn't there is refused with the form's message; one from a file
+    ' that is no backup fails with the server's message and leaves the database online.
     <Fact>
-    Public Sub RestoreNeedsAnExistingFile()
+    Public Sub RestoreNeedsAnExistingBackup()
         app.Ui(Sub() form.txtLocationRestore.Text = Path.Combine(AppHost.Data, "missing.Bak"))
         Assert.Equal({"Are you sure to restore the database now ? ", "File not found ! "}, app.Press(form.btnRestoreNow, "Yes", "OK"))
+        Dim notes As String = Path.Combine(AppHost.Data, "notes.Bak")
+        File.WriteAllText(notes, "This file holds notes, not a backup.")
+        app.Ui(Sub() form.txtLocationRestore.Text = notes)
+        Try
+            Dim texts As List(Of String) = app.Press(form.btnRestoreNow, "Yes", "OK")
+            If texts.Count = 1 Then texts.Add(app.Answer())
+            Assert.Contains("incorrectly formed", texts(1))
+            Assert.Equal(0, Count("SELECT COUNT(*) FROM CardDB"))
+        Finally
+            app.SetOnline("DataDB")
+        End Try
         Close()
     End Sub
 
