@@ -42,18 +42,20 @@ Public Class FrmDB
 
     Private Sub btnTestRemoteServer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTestRemoteServer.Click
         ' ListDirectory succeeds only if the login works and the path can be listed. Every
-        ' WebException gets the same message.
-        Dim request = DirectCast(FtpWebRequest.Create(txtFtpServer.Text), FtpWebRequest)
-        request.Credentials = New NetworkCredential(txtFTPLoginID.Text, txtFTPLoginPass.Text)
-        request.Method = WebRequestMethods.Ftp.ListDirectory
-
+        ' failure, an address that is not an ftp:// URI included, gets the same message.
         Try
+            Dim request = DirectCast(FtpWebRequest.Create(txtFtpServer.Text), FtpWebRequest)
+            request.Credentials = New NetworkCredential(txtFTPLoginID.Text, txtFTPLoginPass.Text)
+            request.Method = WebRequestMethods.Ftp.ListDirectory
+
             Using resp As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
                 MsgBox("FTP Server connect success !", vbInformation, "System")
 
             End Using
         Catch ex As WebException
             Dim response = DirectCast(ex.Response, FtpWebResponse)
+            MsgBox("FTP Server doesn't exist or communicate fail !", vbExclamation, "System")
+        Catch ex As Exception
             MsgBox("FTP Server doesn't exist or communicate fail !", vbExclamation, "System")
         End Try
     End Sub

@@ -153,6 +153,9 @@ Public Class MaintenanceTests
             AppHost.Stop(ftp)
         End Try
         Assert.Equal({"FTP Server doesn't exist or communicate fail !"}, app.Press(form.btnTestRemoteServer))
+        ' A plain host name is no ftp:// address, and gets the same message.
+        app.Ui(Sub() form.txtFtpServer.Text = "127.0.0.1")
+        Assert.Equal({"FTP Server doesn't exist or communicate fail !"}, app.Press(form.btnTestRemoteServer))
         Close()
     End Sub
 
