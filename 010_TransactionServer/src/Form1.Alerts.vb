@@ -82,6 +82,9 @@ Partial Public Class Form1
             SendSMSQuick = True
         Catch ex As Exception
             SendSMSQuick = False
+        Finally
+            ' A failed write still releases the port, so the next send can open it.
+            If serialPort1 IsNot Nothing Then serialPort1.Close()
         End Try
     End Function
 
