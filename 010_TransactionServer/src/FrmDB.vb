@@ -52,9 +52,6 @@ Public Class FrmDB
                 MsgBox("FTP Server connect success !", vbInformation, "System")
 
             End Using
-        Catch ex As WebException
-            Dim response = DirectCast(ex.Response, FtpWebResponse)
-            MsgBox("FTP Server doesn't exist or communicate fail !", vbExclamation, "System")
         Catch ex As Exception
             MsgBox("FTP Server doesn't exist or communicate fail !", vbExclamation, "System")
         End Try
